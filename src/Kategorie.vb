@@ -1,0 +1,11 @@
+Imports System.Data.SqlClient
+Imports System.Windows.Forms.DataGridViewColumn
+Public Class Kategorie
+    ''' <summary>
+    ''' Only closes the form; the grid is read-only, so nothing needs saving.
+    ''' </summary>
+    Private Sub bt_zamknij_Click(sender As Object, e As EventArgs) Handles CloseButton.Click
+        Me.Close()
+    End Sub
+
+End Class
