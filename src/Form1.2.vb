@@ -254,7 +254,7 @@ Partial Public Class Form1
             muj_UserMod = DokPoz.StatusFiskalny
             ' If the composed text does not parse as an Integer, the internal number falls back to
             ' 1.
-            If Not Integer.TryParse(DokPoz.DataWyst.Year.ToString("yyMM") & DokPoz.Id.ToString("000000"), tID) Then tID = 1
+            If Not Integer.TryParse(DokPoz.DataWyst.ToString("yyMM") & DokPoz.Id.ToString("000000"), tID) Then tID = 1
 
             muj_Numer_wewnetrzny_k = tID
             muj_NrDokOryg = Lewo(DokPoz.NrDokOryg, 20)

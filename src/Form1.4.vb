@@ -182,11 +182,11 @@ Partial Public Class Form1
                     ' a 0 is kept.
                     If RecipientId < 0 AndAlso ContractorId > 0 Then RecipientId = ContractorId
 
-                    ' List.Find gives Nothing when no KhId matches, which is the case for -1
+                    ' List.Find gives Nothing when no Id matches, which is the case for -1
                     ' unless a firm carries that id.
-                    DocGT.Kontrahent = LFirm.Find(Function(x) x.KhId = ContractorId)
+                    DocGT.Kontrahent = LFirm.Find(Function(x) x.Id = ContractorId)
 
-                    DocGT.Odbiorca = LFirm.Find(Function(x) x.KhId = RecipientId)
+                    DocGT.Odbiorca = LFirm.Find(Function(x) x.Id = RecipientId)
 
                     If Not TerminPlatnosci Is Nothing AndAlso TerminPlatnosci.ChildNodes.Count > 0 Then
                         ' Only a term of kind D (a date) is read; other kinds leave

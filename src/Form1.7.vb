@@ -3,7 +3,6 @@ Imports System.IO
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
-    Declare Function CharToOem Lib "user32" Alias "CharToOemA" (ByRef lpszSrc As String, ByRef lpszDst As String) As Integer
 
 
     ''' <summary>
@@ -489,13 +488,13 @@ Partial Public Class Form1
     Private Sub Form1_Shown(sender As Object, e As EventArgs) Handles Me.Shown
         Dim fontSize As Single = 15
         ' Creates the key when it is missing, so the reads below return their empty defaults.
-        If Not CheckRegKey(False, "SOFTWARE\\GET IT\\Mitaria GT NEXO") Then CreateRegKey()
-        Dim bnMag As String = ReadRegKey(False, "SOFTWARE\\GET IT\\Mitaria GT NEXO", "mag_symbol", "").Trim
-        Dim km_pl_letter As String = ReadRegKey(False, "SOFTWARE\\GET IT\\Mitaria GT NEXO", "km_pl_letter", "").Trim
-        Dim kh_uzgadnianie As String = ReadRegKey(False, "SOFTWARE\\GET IT\\Mitaria GT NEXO", "kh_uzgadnianie", "").Trim
-        Dim kt_kategoriemag As String = ReadRegKey(False, "SOFTWARE\\GET IT\\Mitaria GT NEXO", "kt_kategoriemag", "").Trim
-        Dim fw_rodzaj As String = ReadRegKey(False, "SOFTWARE\\GET IT\\Mitaria GT NEXO", "fw_rodzaj", "").Trim
-        Dim RapDobRodzaj As String = ReadRegKey(False, "SOFTWARE\\GET IT\\Mitaria GT NEXO", "RapDobRodzaj", "").Trim
+        If Not CheckRegKey(False, "SOFTWARE\\RALSAZA\\Mitaria GT NEXO") Then CreateRegKey()
+        Dim bnMag As String = ReadRegKey(False, "SOFTWARE\\RALSAZA\\Mitaria GT NEXO", "mag_symbol", "").Trim
+        Dim km_pl_letter As String = ReadRegKey(False, "SOFTWARE\\RALSAZA\\Mitaria GT NEXO", "km_pl_letter", "").Trim
+        Dim kh_uzgadnianie As String = ReadRegKey(False, "SOFTWARE\\RALSAZA\\Mitaria GT NEXO", "kh_uzgadnianie", "").Trim
+        Dim kt_kategoriemag As String = ReadRegKey(False, "SOFTWARE\\RALSAZA\\Mitaria GT NEXO", "kt_kategoriemag", "").Trim
+        Dim fw_rodzaj As String = ReadRegKey(False, "SOFTWARE\\RALSAZA\\Mitaria GT NEXO", "fw_rodzaj", "").Trim
+        Dim RapDobRodzaj As String = ReadRegKey(False, "SOFTWARE\\RALSAZA\\Mitaria GT NEXO", "RapDobRodzaj", "").Trim
         Dim kmp_pl As Byte
         Dim kh_uz As Byte
         Dim fw_r As Byte

@@ -96,7 +96,6 @@ Partial Public Class Form1
     Friend WithEvents bt_exit As Button
     Friend WithEvents bt_konwersja As Button
 
-    Public Declare Ansi Function CharToOem Lib "user32" Alias "CharToOemA" (ByVal lpszSrc As String, ByVal lpszDst As String) As Integer
 
     Public Sub New()
         InitializeComponent()
