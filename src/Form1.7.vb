@@ -509,7 +509,8 @@ Partial Public Class Form1
         MagTextBox.Text = bnMag.Trim
 
         ' fw_rodzaj defaults to index 1 unless "0" is stored. The other settings default to 0
-        ' unless "1" is stored, so a stored "-1" also falls back to the default.
+        ' unless "1" (or "2" for the three-way letters and contractor choices) is stored, so a
+        ' stored "-1" also falls back to the default.
         If Not String.IsNullOrEmpty(fw_rodzaj) AndAlso fw_rodzaj = "0" Then
             fw_r = 0
         Else
@@ -528,14 +529,14 @@ Partial Public Class Form1
             kt_km = False
         End If
 
-        If Not String.IsNullOrEmpty(km_pl_letter) AndAlso km_pl_letter = "1" Then
-            kmp_pl = 1
+        If Not String.IsNullOrEmpty(km_pl_letter) AndAlso (km_pl_letter = "1" Or km_pl_letter = "2") Then
+            kmp_pl = CByte(km_pl_letter)
         Else
             kmp_pl = 0
         End If
 
-        If Not String.IsNullOrEmpty(kh_uzgadnianie) AndAlso kh_uzgadnianie = "1" Then
-            kh_uz = 1
+        If Not String.IsNullOrEmpty(kh_uzgadnianie) AndAlso (kh_uzgadnianie = "1" Or kh_uzgadnianie = "2") Then
+            kh_uz = CByte(kh_uzgadnianie)
         Else
             kh_uz = 0
         End If
