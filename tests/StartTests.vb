@@ -6,11 +6,11 @@ Public Class StartTests
 
     <Fact>
     Public Sub Start_InDemoModeWithTheSavedOptions()
-        Using k = Registry.CurrentUser.CreateSubKey(Klucz)
-            k.SetValue("mag_symbol", "AP1") : k.SetValue("km_pl_letter", "1") : k.SetValue("kh_uzgadnianie", "1")
-            k.SetValue("fw_rodzaj", "0") : k.SetValue("kt_kategoriemag", "1") : k.SetValue("RapDobRodzaj", "1")
-        End Using
         Uruchom(Sub()
+                    Using k = Registry.CurrentUser.CreateSubKey(Klucz)
+                        k.SetValue("mag_symbol", "AP1") : k.SetValue("km_pl_letter", "1") : k.SetValue("kh_uzgadnianie", "1")
+                        k.SetValue("fw_rodzaj", "0") : k.SetValue("kt_kategoriemag", "1") : k.SetValue("RapDobRodzaj", "1")
+                    End Using
                     Dim f As New lorvovia.Form1()
                     f.Show() : Application.DoEvents()
                     Assert.True(f.lb_demo.Visible)

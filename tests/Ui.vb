@@ -2,13 +2,15 @@ Imports System.Collections.Concurrent
 Imports System.Reflection
 Imports System.Threading
 
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Runs every test on one UI thread (the program's default form instances belong to the thread
 ''' that made them) and answers the modal windows the program opens, in order.
 ''' </summary>
 Friend Module Ui
     Private ReadOnly Kolejka As New BlockingCollection(Of Action)
-    Private ReadOnly Odpowiedzi As New Queue(Of Action(Of Form))
+    Private ReadOnly Odpowiedzi As New List(Of Action(Of Form))
     Friend ReadOnly Komunikaty As New List(Of String)
     Private WithEvents Zegar As System.Windows.Forms.Timer
 
@@ -30,7 +32,7 @@ Friend Module Ui
         Dim Gotowe As New ManualResetEventSlim()
         Kolejka.Add(Sub()
                         Odpowiedzi.Clear() : Komunikaty.Clear()
-                        For Each a In Answers : Odpowiedzi.Enqueue(a) : Next
+                        Odpowiedzi.AddRange(Answers)
                         Try
                             Cialo()
                         Catch ex As Exception
@@ -46,7 +48,7 @@ Friend Module Ui
     Friend Function Okno() As lorvovia.Form1
         Dim f = lorvovia.My.MyProject.Forms.Form1
         If Not f.Visible Then
-            Odpowiedzi.Enqueue(Wynik(DialogResult.OK))
+            Odpowiedzi.Insert(0, Wynik(DialogResult.OK))
             f.Show()
             Application.DoEvents()
         End If
@@ -63,7 +65,9 @@ Friend Module Ui
                 f.Tag = "odpowiedziano"
                 Dim Tekst = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
                 If Tekst IsNot Nothing Then Komunikaty.Add(CStr(Tekst.GetValue(f)))
-                If Odpowiedzi.Count > 0 Then Odpowiedzi.Dequeue()(f) Else f.DialogResult = DialogResult.Cancel
+                Dim Odp = If(Odpowiedzi.Count > 0, Odpowiedzi(0), Wynik(DialogResult.Cancel))
+                If Odpowiedzi.Count > 0 Then Odpowiedzi.RemoveAt(0)
+                Odp(f)
                 Return
             End If
             Dim Log = TryCast(f, lorvovia.LogResult)
