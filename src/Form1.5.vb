@@ -667,8 +667,8 @@ Partial Public Class Form1
 
 
         If (DodajKontr) Then
-            rw("P01") = KhTyp
             khTable.ImportRow(rw)
+            khTable.Rows(khTable.Rows.Count - 1)("P01") = KhTyp
         End If
 
         rez = SymbolKh

@@ -80,6 +80,11 @@ Friend Module Ui
         Return Obiekt.GetType().GetField(Nazwa, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(Obiekt)
     End Function
 
+    ''' <summary>The text of the tip last shown by the ToolTip.</summary>
+    Friend Function Dymek(Tip As ToolTip) As String
+        Return CType(Pole(Tip, "tooltip_window"), Control).Text
+    End Function
+
     Friend Function Dane(Nazwa As String) As String
         Return Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", Nazwa)
     End Function
