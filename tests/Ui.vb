@@ -67,7 +67,7 @@ Friend Module Ui
                 If Tekst IsNot Nothing Then Komunikaty.Add(CStr(Tekst.GetValue(f)))
                 Dim Odp = If(Odpowiedzi.Count > 0, Odpowiedzi(0), Wynik(DialogResult.Cancel))
                 If Odpowiedzi.Count > 0 Then Odpowiedzi.RemoveAt(0)
-                Odp(f)
+                f.BeginInvoke(New Action(Sub() Odp(f)))
                 Return
             End If
             Dim Log = TryCast(f, lorvovia.LogResult)
