@@ -77,7 +77,11 @@ Friend Module Ui
 
     ''' <summary>Reads a private field of the program's object.</summary>
     Friend Function Pole(Obiekt As Object, Nazwa As String) As Object
-        Return Obiekt.GetType().GetField(Nazwa, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(Obiekt)
+        Dim Typ = Obiekt.GetType()
+        Do While Typ.GetField(Nazwa, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance) Is Nothing
+            Typ = Typ.BaseType
+        Loop
+        Return Typ.GetField(Nazwa, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(Obiekt)
     End Function
 
     ''' <summary>The text of the tip last shown by the ToolTip.</summary>
