@@ -116,7 +116,7 @@ Partial Public Class Form1
         dodaj_opis_kat(f_kat, "Dokumenty z programu KS-AOW (Mitaria Apteka Windows)", "", "", "", "")
         dodaj_opis_kat(f_kat, "Faktura Sprzedaży", "FS - Faktura Sprzedaży", "FSV", "FS", "SPRZEDAŻ" + sufix)
         dodaj_opis_kat(f_kat, "Korekta Faktury Sprzedaży", "KFS - Korekta Faktura Sprzedaży", "KSV", "KFS", "SPRZEDAŻ" + sufix)
-        dodaj_opis_kat(f_kat, "Faktura Zakupu - Towary Handlowe", "FZ - Faktura Zakupu", "FZ i FZZ", "FZV", "ZAKUP" + sufix)
+        dodaj_opis_kat(f_kat, "Faktura Zakupu - Towary Handlowe", "FZ - Faktura Zakupu", "FZV", "FZ i FZZ", "ZAKUP" + sufix)
         dodaj_opis_kat(f_kat, "Faktura Zakupu - Towary Handlowe Samorozliczenie VAT", "FZ - Faktura Zakupu", "FZN", "FZS", "ZAKUPNP" + sufix)
         dodaj_opis_kat(f_kat, "Faktura Zakupu - Kosztowe", "FZ - Faktura Zakupu", "FKV", "----", "KOSZT" + sufix)
         dodaj_opis_kat(f_kat, "Faktura Zakupu - Zakup Środka Trwałego", "FZ - Faktura Zakupu", "FTV", "----", "TRWAŁY" + sufix)

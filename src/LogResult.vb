@@ -32,7 +32,7 @@ Public Class LogResult
         bt_zamknij.Visible = False
         TopMost = NaWierzchu
         WindowState = If(Maksymalizuj, FormWindowState.Maximized, FormWindowState.Normal)
-        If Wlasciciel IsNot Nothing Then Location = New Point(Wlasciciel.Right, Wlasciciel.Top)
+        If Wlasciciel IsNot Nothing Then Location = New Point(Math.Max(0, Math.Min(Wlasciciel.Right, Screen.FromControl(Wlasciciel).WorkingArea.Right - Width)), Wlasciciel.Top)
         Show(Wlasciciel)
         Application.DoEvents()
     End Sub
