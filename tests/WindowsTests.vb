@@ -14,6 +14,7 @@ Public Class WindowsTests
         Dim Wiersz = Function(t As DataTable, Dokument As String) t.Rows.Cast(Of DataRow).Where(Function(r) CStr(r("RD")).StartsWith(Dokument)).Select(Function(r) r("GT") & "|" & r("KT")).ToArray()
         Assert.Equal({"FS - Faktura Sprzedaży|SPRZEDAŻ_AP1"}, Wiersz(Tabele(0), "Faktura Sprzedaży"))
         Assert.Equal({"FZ - Faktura Zakupu|WEWNĘTRZNA_AP1"}, Wiersz(Tabele(0), "Faktura Wewnętrzna"))
+        Assert.Equal({"FZV|FZ i FZZ"}, Tabele(0).Rows.Cast(Of DataRow).Where(Function(r) CStr(r("RD")) = "Faktura Zakupu - Towary Handlowe").Select(Function(r) r("KS") & "|" & r("XML")))
         Assert.Equal({"RF - raport fiskalny|DETAL_AP1"}, Wiersz(Tabele(0), "Cała sprzedaż dobowa"))
         Assert.Equal({"FWN - Faktura Wewnętrzna Podatku Należnego|WEWNĘTRZNA", "FWO - Faktura Wewnętrzna Podatku Naliczonego|WEWNĘTRZNA"}, Wiersz(Tabele(1), "Faktura Wewnętrzna"))
         Assert.Equal({"PA - Paragon Fiskalny|DETAL"}, Wiersz(Tabele(1), "Cała sprzedaż dobowa"))
