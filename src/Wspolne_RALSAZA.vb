@@ -52,7 +52,8 @@ Namespace Global.Wspolne_GETIT
                 If TypeOf Wartosc Is Date Then Wynik = CDate(Wartosc)
             ElseIf Wartosc IsNot Nothing Then
                 Dim Cyfry As String = New String(CStr(Wartosc).Where(Function(z) Char.IsDigit(z)).ToArray())
-                If Cyfry.Length >= 8 Then Date.TryParseExact(Cyfry.Substring(0, 8), "yyyyMMdd", Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, Wynik)
+                Dim Data As Date
+                If Cyfry.Length >= 8 AndAlso Date.TryParseExact(Cyfry.Substring(0, 8), "yyyyMMdd", Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, Data) Then Wynik = Data
             End If
             Return Wynik
         End Function
