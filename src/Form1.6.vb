@@ -197,9 +197,9 @@ Partial Public Class Form1
                             ' Rates with a null or zero net amount produce no line.
                             If rw(pola_netto(tind1)) <> 0 Then
                                 tmpKwotaVat = 0
+                                tmpNieZero = True
                                 'Kolejność ma duże znaczenie
                                 If Not String.IsNullOrEmpty(pola_vat(tind1).Trim()) Then
-                                    tmpNieZero = True
                                     ' A named VAT field that is null or zero suppresses the line
                                     ' for this rate.
                                     If IsDBNull(rw(pola_vat(tind1))) Then

@@ -180,8 +180,8 @@ Partial Public Class Form1
                 If Not IsDBNull(rw(pola_netto(ind2))) Then
                     If rw(pola_netto(ind2)) <> 0 Then
                         vat = 0
+                        zawartosc_jest = True
                         If Not String.IsNullOrEmpty(pola_vat(ind2).Trim) Then
-                            zawartosc_jest = True
                             If IsDBNull(rw(pola_vat(ind2))) Then
                                 zawartosc_jest = False
                             Else

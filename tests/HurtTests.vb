@@ -43,16 +43,21 @@ Public Class HurtTests
         Assert.Equal({"""FS""", """KFS""", """FZ""", """KFZ""", """FZ""", """KFZ""", """RW""", """PW""", """RW""", """PW""", """KONTRAHENCI"""}, XmlTests.Naglowki(Epp))
     End Sub
 
-    <Fact>
-    Public Sub Konwersja_HurtDbfToEpp()
+    Private Shared Function HurtDoEpp(Plik As String) As String
         Dim Epp As String = Nothing
         Uruchom(Sub()
                     Dim f = Przygotuj()
                     f.TypHurt_FS = "FS" : f.TypHurt_KFS = "KFS" : f.TypHurt_PZ = "PZ" : f.TypHurt_PZK = "PZK" : f.TypHurt_RT = "RT"
                     f.TypHurt_PT = "PT" : f.TypHurt_RW = "RW" : f.TypHurt_PW = "PW" : f.TypHurt_FZ = "FZ" : f.TypHurt_KFZ = "KFZ" : f.TypHurt_NrFK = 3
                     f.Write_Config_XML()
-                    Epp = XmlTests.Konwertuj(f, Dane("hurt.dbf"))
+                    Epp = XmlTests.Konwertuj(f, Dane(Plik))
                 End Sub, Wynik(DialogResult.OK), Wynik(DialogResult.OK))
+        Return Epp
+    End Function
+
+    <Fact>
+    Public Sub Konwersja_HurtDbfToEpp()
+        Dim Epp = HurtDoEpp("hurt.dbf")
         Assert.Equal("Koniec", Komunikaty.Last())
         Dim FS = XmlTests.Wiersze(Epp, """FS"",").Single()
         Assert.Contains(",""SPRZEDAŻ"",""SPRZEDAŻ"",,", FS)
@@ -64,6 +69,17 @@ Public Class HurtTests
         Assert.Contains(",""RW"",""RW"",,", XmlTests.Wiersze(Epp, """PW"",1,0,1,,,""PW/1/H""").Single())
         Assert.Single(XmlTests.Wiersze(Epp, """23"",23.0000,100.0000,23.0000,123.0000"))
         Assert.Single(XmlTests.Wiersze(Epp, """8"",8.0000,200.0000,16.0000,216.0000"))
+    End Sub
+
+    ''' <summary>In each file: a document with only 0 % and zw, and one whose zero-VAT rate comes before them.</summary>
+    <Fact>
+    Public Sub ZeroAndExemptRates_WriteTheirLines_AfterAnyRate()
+        For Each Epp In {DbfTests.DbfDoEpp("apteka23.dbf"), HurtDoEpp("hurt0zw.dbf")}
+            For Each Linia In {"""0"",0.0000,70.0000,0.0000,70.0000", """zw"",-1.0000,30.0000,0.0000,30.0000", """0"",0.0000,20.0000,0.0000,20.0000", """zw"",-1.0000,10.0000,0.0000,10.0000"}
+                Assert.Single(XmlTests.Wiersze(Epp, Linia))
+            Next
+            Assert.All(XmlTests.Wiersze(Epp, """npo"""), Sub(w) Assert.StartsWith("""npo"",-4.0000,80.0000,", w))
+        Next
     End Sub
 
     <Fact>
