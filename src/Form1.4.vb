@@ -174,9 +174,9 @@ Partial Public Class Form1
                         DocGT.StatusFiskalny = 0
                     End If
 
-                    ' This is the lp attribute or -1. On a reused receipt it is overwritten by the
-                    ' current receipt's lp.
-                    DocGT.Id = DocId
+                    ' This is the lp attribute or -1; a receipt keeps 0, the mark of the one
+                    ' document the receipts are folded into.
+                    DocGT.Id = If(DocTyp = "SBKF" OrElse DocTyp = "SBKN", 0, DocId)
 
                     ' The recipient falls back to the contractor only while it is still negative;
                     ' a 0 is kept.
@@ -538,7 +538,7 @@ Partial Public Class Form1
                 ' 50th gives 10 + 20 = 30. Once numer_dok exceeds licznik the ratio passes 1 and
                 ' the bar shows 50.
                 ProgressBar.Value = CInt(If((numer_dok / licznik) * 40 > 40, 50, 10 + Int((numer_dok / licznik) * 40)))
-                fmLogRes.LogProcent(CInt(If((numer_dok / licznik) * 40 > 40, 40, 10 + Int((numer_dok / licznik) * 40))))
+                fmLogRes.LogProcent(CInt(If((numer_dok / licznik) * 40 > 40, 50, 10 + Int((numer_dok / licznik) * 40))))
 
                 ' Windows messages are processed only every 50th document, which keeps the form
                 ' responsive at low cost.

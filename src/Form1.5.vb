@@ -217,6 +217,8 @@ Partial Public Class Form1
 
         Catch ex As Exception
             MsgBox("Ten plik DBF posiada uszkodzoną strukturę danych. Opis błędu: " + ex.Message, vbCritical, "Mitaria GT")
+            OleDbDataAdapter1.Dispose()
+            OleDbConnection1.Close()
             Exit Sub
         End Try
 
@@ -465,6 +467,7 @@ Partial Public Class Form1
         Try
             OleDbDataAdapter1.Dispose()
             wH.Dispose()
+            OleDbConnection1.Close()
         Catch ex As Exception
 
         End Try

@@ -41,7 +41,7 @@ Partial Public Class Form1
             ' the value is missing, the default is written, but this call still returns an empty
             ' string rather than DefKey.
             If ReadRegKey.Trim = "__!__" Then
-                WriteRegKey(True, Vkey, DefKey)
+                WriteRegKey(HKLM, Vkey, DefKey)
                 ReadRegKey = ""
             End If
         Catch ex As Exception
@@ -213,6 +213,7 @@ Partial Public Class Form1
         Dim w As New fm_hurt_dokum
         w.ShowDialog(Me)
         w.Close()
+        w.Dispose()
     End Sub
 
     ''' <summary>

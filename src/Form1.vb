@@ -324,7 +324,7 @@ Partial Public Class Form1
                 ' Types 57 and 59 are written a second time as 56 and 58. GTTyp is changed on the
                 ' Document object held in LDokum, so the later end-date, MPP and JPK passes see 56
                 ' or 58, not the original type.
-                If (OK AndAlso _cdok.GTTyp = 57) Or _cdok.GTTyp = 59 Then
+                If OK AndAlso (_cdok.GTTyp = 57 Or _cdok.GTTyp = 59) Then
                     If _cdok.GTTyp = 57 Then _cdok.GTTyp = 56
                     If _cdok.GTTyp = 59 Then _cdok.GTTyp = 58
 

@@ -163,8 +163,9 @@ Public Class fm_hurt_dokum
                 ToolTip1.Show("Symbol" & vbNewLine & "Mitaria" & vbNewLine & "nie może" & vbNewLine & "być pusty", Me, dg1.Location.X, dg1.Location.Y, 1)
                 ToolTip1.Show("Symbol" & vbNewLine & "Mitaria" & vbNewLine & "nie może" & vbNewLine & "być pusty", Me, dg1.Location.X, dg1.Location.Y, 5000)
                 dg1.Focus()
-                ' Focus goes to the edited row's symbol cell.
-                dg1.CurrentCell = dg1.Rows(e.RowIndex).Cells("KS")
+                ' Focus goes to the edited row's symbol cell once the grid has finished moving to
+                ' the next one; setting it inside this handler is a reentrant cell change.
+                dg1.BeginInvoke(New Action(Sub() dg1.CurrentCell = dg1.Rows(e.RowIndex).Cells("KS")))
                 dg1.Focus()
                 Exit Sub
             End If

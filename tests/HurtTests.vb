@@ -84,7 +84,7 @@ Public Class HurtTests
 
     <Fact>
     Public Sub HurtWindow_ChecksItsInput_AndRestoresTheDefaults()
-        Dim Dymki As New List(Of String), Domyslne As String() = Nothing
+        Dim Dymki As New List(Of String), Domyslne As String() = Nothing, PoPustym As Integer
         Uruchom(Sub()
                     Dim f = Przygotuj()
                     f.TypHurt_FS = "FS" : f.TypHurt_NrFK = 3
@@ -94,6 +94,9 @@ Public Class HurtTests
                 End Sub,
                 Sub(w)
                     Dim Okno = CType(w, lorvovia.fm_hurt_dokum)
+                    Okno.dg1.CurrentCell = Okno.dg1.Rows(0).Cells("KS") : Okno.dg1.BeginEdit(True) : Okno.dg1.EditingControl.Text = ""
+                    Okno.dg1.CurrentCell = Okno.dg1.Rows(3).Cells("KS") : Application.DoEvents()
+                    PoPustym = Okno.dg1.CurrentCell.RowIndex
                     Wpisz(w, Symbole.Select(Function(s, i) If(i = 4, " ", "X")).ToArray(), "3")
                     Dymki.Add(Dymek(Okno.ToolTip1))
                     Wpisz(w, Symbole, "abc")
@@ -106,6 +109,7 @@ Public Class HurtTests
                     Okno.bt_anuluj.PerformClick()
                 End Sub, Wynik(DialogResult.Yes))
         Assert.Equal({"Symbol" & vbNewLine & "Mitaria" & vbNewLine & "nie może" & vbNewLine & "być pusty", "Musi być numerem", "Musi wartością dodatnią"}, Dymki)
+        Assert.Equal(0, PoPustym)
         Assert.Equal({"HSFV", "HSFVK", "HZPZ", "HZPZK", "HSRT", "HZPT", "HSRW", "HZPW", "HZFV", "HZFVK"}, Domyslne)
     End Sub
 
