@@ -137,7 +137,7 @@ Partial Public Class Form1
     Private Sub OpisToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles OpisToolStripMenuItem.Click
         ' Quotes are stripped from the executable path. If it yields no directory, the current
         ' directory is used.
-        Dim NazwaOpisu As String = IO.Path.GetDirectoryName(Environment.GetCommandLineArgs(0).Replace("""", "").Replace("""", "").Replace("""", "").Trim())
+        Dim NazwaOpisu As String = IO.Path.GetDirectoryName(Environment.GetCommandLineArgs(0).Replace("""", "").Trim())
 
         If String.IsNullOrEmpty(NazwaOpisu) Then NazwaOpisu = System.Environment.CurrentDirectory
         NazwaOpisu += "\Opis Programu MITARIA GT.pdf"
@@ -299,8 +299,8 @@ Partial Public Class Form1
                                   ByVal LKh As List(Of Counterparty), ByVal PdmNIP As String, ByVal MagSymbol As String,
                                   ByVal fmLogRes As LogResult) As Boolean
         ' Both dates are parsed as yyyymmdd and passed to the header in this order.
-        Dim DataDoStr As Date = Wspolne_RALSAZA.Str2Date(DataOd, Wspolne_RALSAZA.Str2DateEnum.yyyymmdd)
-        Dim DataOdStr As Date = Wspolne_RALSAZA.Str2Date(DataDo, Wspolne_RALSAZA.Str2DateEnum.yyyymmdd)
+        Dim DtOd As Date = Wspolne_RALSAZA.Str2Date(DataOd, Wspolne_RALSAZA.Str2DateEnum.yyyymmdd)
+        Dim DtDo As Date = Wspolne_RALSAZA.Str2Date(DataDo, Wspolne_RALSAZA.Str2DateEnum.yyyymmdd)
 
         Dim OK As Boolean
 
@@ -310,7 +310,7 @@ Partial Public Class Form1
         ' overwrites an existing file.
         Dim SW As IO.StreamWriter = New IO.StreamWriter(tx_file_insert.Text.Trim, False, System.Text.Encoding.GetEncoding(1250))
 
-        OK = ZapiszNaglowekEpp(SW, "Konwerter MITARIA->EPP", "", "", "", PdmNIP, MagSymbol, DataDoStr, DataOdStr, "Konwerter MITARIA->GT wersja: " & " " & Reg_Proj_Wersja & " " & "Licencja dla: " & LicenseName, "1.07", "1250", "0")
+        OK = ZapiszNaglowekEpp(SW, "Konwerter MITARIA->EPP", "", "", "", PdmNIP, MagSymbol, DtOd, DtDo, "Konwerter MITARIA->GT wersja: " & " " & Reg_Proj_Wersja & " " & "Licencja dla: " & LicenseName, "1.07", "1250", "0")
 
         If OK Then
             Dim licz As Integer = 1
