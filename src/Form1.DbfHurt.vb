@@ -3,8 +3,6 @@ Imports System.IO
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
-    'Required by the Windows Form Designer
-
     Private Function suma_vat_hurt(ByVal rw As DataRow, ByRef wynik As Decimal) As Boolean
         Try
             ' Sums the six VAT columns with null counted as 0. On any error the total is set to 0
@@ -25,9 +23,9 @@ Partial Public Class Form1
 
     Private Function fakt_zakupu_hurt(ByVal sw As StreamWriter, ByVal rw As DataRow, ByVal khTable As DataTable, ByVal KatDodatek As String, ByVal ObsWewn As Boolean, ByVal Wewn1 As Boolean) As Boolean
         Dim wynik As Boolean = True
-        Dim laczna_kwota_faktury, laczna_wartosc_vat, przychody_netto As Decimal
-        Dim numer_faktury_NF, numer_dok, nazwa_kh, nazwa_skr, nr_kh, nip_kh, adr1, adr2, adresat, typD_base, typD_doc, rodzaj_km, dat_rez As String
-        Dim oplacono As Boolean = True
+        Dim laczna_kwota_netto, laczna_wartosc_vat, przychody_netto As Decimal
+        Dim nazwa_kh, numer_dok, nip_kh, symbol_kh, dat_sprz, nazwa_skr, adr1, adr2, numer_kor, typD_base, typD_doc, rodzaj_km, dat_wyst As String
+        Dim przelew As Boolean = True
 
         typD_base = rw("TYPD").ToString.Trim
         Select Case typD_base
@@ -50,37 +48,37 @@ Partial Public Class Form1
                 blad("Nie rozpoznany typ dokumentu: " & typD_base, Nothing, Nothing, Nothing)
                 Return False
         End Select
-        nazwa_kh = txtConvert(ConversionProfile, "WIN", rw("NIPK").ToString)
+        nip_kh = txtConvert(ConversionProfile, "WIN", rw("NIPK").ToString)
         numer_dok = txtConvert(ConversionProfile, "WIN", rw("NDOK").ToString)
-        numer_faktury_NF = txtConvert(ConversionProfile, "WIN", rw("NZWK").ToString)
-        dat_rez = DateConv(rw("DTA2"))
-        nr_kh = DateConv(rw("DTA3"))
+        nazwa_kh = txtConvert(ConversionProfile, "WIN", rw("NZWK").ToString)
+        dat_wyst = DateConv(rw("DTA2"))
+        dat_sprz = DateConv(rw("DTA3"))
         adr1 = txtConvert(ConversionProfile, "WIN", rw("ADRK").ToString)
-        adresat = txtConvert(ConversionProfile, "WIN", rw("NDKR").ToString)
-        nazwa_skr = ustal_kh(rw, khTable, True, 1)
+        numer_kor = txtConvert(ConversionProfile, "WIN", rw("NDKR").ToString)
+        symbol_kh = ustal_kh(rw, khTable, True, 1)
 
         ' Only "G" marks cash. A null or any other code leaves the document as paid by transfer.
         If Not IsDBNull(rw("FPLT")) Then
-            If rw("FPLT") = "G" Then oplacono = False
-            If rw("FPLT") = "P" Then oplacono = True
+            If rw("FPLT") = "G" Then przelew = False
+            If rw("FPLT") = "P" Then przelew = True
         End If
 
         ' VB And does not short-circuit, so all three totals are always computed and each failing
         ' one logs its own error. Any failure returns before a single header field is written.
-        If Not (suma_netto_hurt(rw, laczna_kwota_faktury) And
+        If Not (suma_netto_hurt(rw, laczna_kwota_netto) And
                 suma_vat_hurt(rw, laczna_wartosc_vat) And
                 suma_koszt_zakupu_hurt(rw, przychody_netto)) Then Return False
         Try
 
             ' The placeholder also appears in the error messages below.
             If numer_dok.Length = 0 Then numer_dok = "Brak numeru"
-            ' Numbers of 40 or more characters go through StringsLeftEPP with a limit of 40;
-            ' shorter ones are used as they are. NZWK therefore fills both nip_kh and
-            ' numer_faktury_NF.
-            If numer_faktury_NF.Length > 39 Then
-                nip_kh = StringsLeftEPP(numer_faktury_NF, 40)
+            ' Names of 40 or more characters go through StringsLeftEPP with a limit of 40;
+            ' shorter ones are used as they are. NZWK therefore fills both nazwa_skr and
+            ' nazwa_kh.
+            If nazwa_kh.Length > 39 Then
+                nazwa_skr = StringsLeftEPP(nazwa_kh, 40)
             Else
-                nip_kh = numer_faktury_NF
+                nazwa_skr = nazwa_kh
             End If
             If adr1.Length > 49 Then
                 Dim indx As Byte
@@ -108,31 +106,31 @@ Partial Public Class Form1
             '   "NUMER_NARASTAJACO";NR_ZEWNETRZNY
             sw.Write(numer_dok.Trim.Replace("'", "") & """,")
             ' Both branches must close four fields so the later columns stay aligned. Only
-            ' corrections carry the recipient (defaulting to "Brak") and the DTA4 date.
+            ' corrections carry the corrected number (defaulting to "Brak") and the DTA4 date.
             If Strings.Left(typD_doc, 1) = "F" Then
                 sw.Write(",,,,")
             Else
-                If adresat.Length = 0 Then adresat = "Brak"
-                sw.Write("""" & adresat.Trim.Replace("'", "") & """," & DateConv(rw("DTA4")) & ",,,")
+                If numer_kor.Length = 0 Then numer_kor = "Brak"
+                sw.Write("""" & numer_kor.Trim.Replace("'", "") & """," & DateConv(rw("DTA4")) & ",,,")
             End If
-            sw.Write("""" & nazwa_skr & """,""" & nip_kh.Trim.Replace("'", "") & """,""" & numer_faktury_NF.Trim.Replace("'", "") & """,")
-            sw.Write("""" & adr2.Trim.Replace("'", "") & """,,""" & adr1.Trim.Replace("'", "") & """,""" & nazwa_kh & """,""" & rodzaj_km & """,""" & rodzaj_km & """,," & dat_rez & ",")
-            sw.Write(nr_kh & "," & nr_kh & ",1,1,""Cena ostanitej dost."",")
+            sw.Write("""" & symbol_kh & """,""" & nazwa_skr.Trim.Replace("'", "") & """,""" & nazwa_kh.Trim.Replace("'", "") & """,")
+            sw.Write("""" & adr2.Trim.Replace("'", "") & """,,""" & adr1.Trim.Replace("'", "") & """,""" & nip_kh & """,""" & rodzaj_km & """,""" & rodzaj_km & """,," & dat_wyst & ",")
+            sw.Write(dat_sprz & "," & dat_sprz & ",1,1,""Cena ostanitej dost."",")
 
             ' "NETTO      ";"VAT          ";"BRUTTO       ";"PRZYCHODY_NETTO";"PRZYCHODY_VAT ";"PROCENT_VAT";"FORMA_PLATNOSCI           ;
-            sw.Write(NFormat(laczna_kwota_faktury, "0.0000") & "," &
+            sw.Write(NFormat(laczna_kwota_netto, "0.0000") & "," &
                 NFormat(laczna_wartosc_vat, "0.0000") & "," &
-                NFormat(laczna_kwota_faktury + laczna_wartosc_vat, "0.0000") & "," &
-                IIf(ObsWewn And typD_doc = "WV", "0.0000", NFormat(laczna_kwota_faktury, "0.0000")) &
-                ",,0.0000,""" & IIf(oplacono, "przelew", "gotówka") & """,")
+                NFormat(laczna_kwota_netto + laczna_wartosc_vat, "0.0000") & "," &
+                IIf(ObsWewn And typD_doc = "WV", "0.0000", NFormat(laczna_kwota_netto, "0.0000")) &
+                ",,0.0000,""" & IIf(przelew, "przelew", "gotówka") & """,")
             sw.Write(DateConv(rw("DTA4")))
             ' The two branches write the same pair of fields in swapped order. For transfer the
             ' gross total goes second; for cash it goes first.
-            If oplacono Then
+            If przelew Then
                 'ROZLICZONO_ZL;ROZLICZONO_WAL;SKONTO;RACHUNEK;RACHUNEK_OTO;ODEBRANO;UWZGLEDNIAC_PRZY_NALEZNOSCI;NUMER_RACHUNKU;
-                sw.Write(",0.0000," & NFormat(laczna_kwota_faktury + laczna_wartosc_vat, "0.0000"))
+                sw.Write(",0.0000," & NFormat(laczna_kwota_netto + laczna_wartosc_vat, "0.0000"))
             Else
-                sw.Write("," & NFormat(laczna_kwota_faktury + laczna_wartosc_vat, "0.0000"))
+                sw.Write("," & NFormat(laczna_kwota_netto + laczna_wartosc_vat, "0.0000"))
                 'ROZLICZONO_ZL;ROZLICZONO_WAL;SKONTO;RACHUNEK;RACHUNEK_OTO;ODEBRANO;UWZGLEDNIAC_PRZY_NALEZNOSCI;NUMER_RACHUNKU;
                 sw.Write(",0.0000")
             End If
@@ -141,10 +139,10 @@ Partial Public Class Form1
             sw.WriteLine("""Polska"",""PL"",0")
             ' The blank line ends the header section before [ZAWARTOSC] is appended.
             sw.WriteLine("")
-            Dim bbb As String
-            bbb = zapisz_zawartosc_hurt(sw, rw)
-            If bbb.Trim.Length > 0 Then
-                blad("Wystąpił błąd przy zapisie dokumentów zakupu numer: " & numer_dok & " Opis błędu: " & bbb, Nothing, Nothing, Nothing)
+            Dim blad_zawartosci As String
+            blad_zawartosci = zapisz_zawartosc_hurt(sw, rw)
+            If blad_zawartosci.Trim.Length > 0 Then
+                blad("Wystąpił błąd przy zapisie dokumentów zakupu numer: " & numer_dok & " Opis błędu: " & blad_zawartosci, Nothing, Nothing, Nothing)
                 wynik = False
             End If
         Catch ex As Exception
@@ -160,7 +158,7 @@ Partial Public Class Form1
     ''' Lines written before a failure stay in the stream.
     ''' </summary>
     Private Function zapisz_zawartosc_hurt(ByVal sw As StreamWriter, ByVal rw As DataRow) As String
-        Dim wynik, abc As String
+        Dim wynik, stawka As String
         Dim zawartosc_jest As Boolean
 
         wynik = ""
@@ -199,9 +197,9 @@ Partial Public Class Form1
                             ' entries must be whole numbers or "zw", which is written as -1.0000.
                             ' Example: rate "23", net 100, VAT 23 gives
                             ' "23",23.0000,100.0000,23.0000,123.0000.
-                            abc = stawka_Vat(ind2)
-                            sw.WriteLine("""" & abc & """," &
-                                         IIf(abc = "zw", "-1", abc) & ".0000," &
+                            stawka = stawka_Vat(ind2)
+                            sw.WriteLine("""" & stawka & """," &
+                                         IIf(stawka = "zw", "-1", stawka) & ".0000," &
                                          NFormat(rw(pola_netto(ind2)), "0.0000") & "," &
                                          NFormat(vat, "0.0000") & "," &
                                          NFormat(rw(pola_netto(ind2)) + vat, "0.0000"))
@@ -228,9 +226,9 @@ Partial Public Class Form1
 
     Private Function fakt_sprzedazy_hurt(ByVal sw As StreamWriter, ByVal rw As DataRow, ByVal khTable As DataTable, ByVal KatDodatek As String) As Boolean
         Dim wynik As Boolean = True
-        Dim laczna_kwota_faktury, laczna_wartosc_vat, przychody_netto As Decimal
-        Dim numer_faktury_NF, numer_dok, nazwa_kh, nazwa_skr, nr_kh, nip_kh, adr1, adr2, adresat, typD_base, typD_doc, rodzaj_km, dat_rez As String
-        Dim oplacono As Boolean = True
+        Dim laczna_kwota_netto, laczna_wartosc_vat, przychody_netto As Decimal
+        Dim nazwa_kh, numer_dok, nip_kh, symbol_kh, dat_sprz, nazwa_skr, adr1, adr2, numer_kor, typD_base, typD_doc, rodzaj_km, dat_wyst As String
+        Dim przelew As Boolean = True
 
         typD_base = rw("TYPD").ToString.Trim
         Select Case typD_base
@@ -242,31 +240,31 @@ Partial Public Class Form1
                 blad("Nie rozpoznany typ dokumentu: " & typD_base, Nothing, Nothing, Nothing)
                 Return False
         End Select
-        nazwa_kh = txtConvert(ConversionProfile, "WIN", rw("NIPK").ToString.Trim)
+        nip_kh = txtConvert(ConversionProfile, "WIN", rw("NIPK").ToString.Trim)
         numer_dok = txtConvert(ConversionProfile, "WIN", rw("NDOK").ToString.Trim)
-        numer_faktury_NF = txtConvert(ConversionProfile, "WIN", rw("NZWK").ToString.Trim)
-        dat_rez = DateConv(rw("DTA2"))
-        nr_kh = DateConv(rw("DTA3"))
+        nazwa_kh = txtConvert(ConversionProfile, "WIN", rw("NZWK").ToString.Trim)
+        dat_wyst = DateConv(rw("DTA2"))
+        dat_sprz = DateConv(rw("DTA3"))
         adr1 = txtConvert(ConversionProfile, "WIN", rw("ADRK").ToString.Trim)
-        adresat = txtConvert(ConversionProfile, "WIN", rw("NDKR").ToString.Trim)
-        nazwa_skr = ustal_kh(rw, khTable, True, 2)
+        numer_kor = txtConvert(ConversionProfile, "WIN", rw("NDKR").ToString.Trim)
+        symbol_kh = ustal_kh(rw, khTable, True, 2)
         rodzaj_km = "SPRZEDAŻ" & KatDodatek
 
         If Not IsDBNull(rw("FPLT")) Then
-            If rw("FPLT") = "G" Then oplacono = False
-            If rw("FPLT") = "P" Then oplacono = True
+            If rw("FPLT") = "G" Then przelew = False
+            If rw("FPLT") = "P" Then przelew = True
         End If
 
         ' Not ... Or does not short-circuit either, so all three totals run. Any False returns
         ' before anything is written to the stream.
-        If Not suma_netto_hurt(rw, laczna_kwota_faktury) Or Not suma_vat_hurt(rw, laczna_wartosc_vat) Or Not suma_koszt_zakupu_hurt(rw, przychody_netto) Then Return False
+        If Not suma_netto_hurt(rw, laczna_kwota_netto) Or Not suma_vat_hurt(rw, laczna_wartosc_vat) Or Not suma_koszt_zakupu_hurt(rw, przychody_netto) Then Return False
         Try
 
             If numer_dok.Length = 0 Then numer_dok = "Brak numeru"
-            If numer_faktury_NF.Length > 39 Then
-                nip_kh = StringsLeftEPP(numer_faktury_NF, 40)
+            If nazwa_kh.Length > 39 Then
+                nazwa_skr = StringsLeftEPP(nazwa_kh, 40)
             Else
-                nip_kh = numer_faktury_NF
+                nazwa_skr = nazwa_kh
             End If
             If adr1.Length > 49 Then
                 Dim indx As Byte
@@ -290,31 +288,31 @@ Partial Public Class Form1
             '   "TYP      ";"STATUS;VAT_MARZA;FORMAT_VAT;"NUMER_FAKTURY  ";"KOREKTA;FAKTURA_ZALICZKOWA;"NUMER_NARASTAJACO  ";
             sw.Write("""" & typD_doc & """,1,0,1,,,""")
             sw.Write(numer_dok & """,")
-            ' Both branches close two fields. Only KFS carries the recipient (defaulting to
+            ' Both branches close two fields. Only KFS carries the corrected number (defaulting to
             ' "Brak") and DTA4.
             If Strings.Left(typD_doc, 1) = "F" Then
                 sw.Write(",,")
             Else
-                If adresat.Length = 0 Then adresat = "Brak"
-                sw.Write("""" & adresat & """," & DateConv(rw("DTA4")) & ",")
+                If numer_kor.Length = 0 Then numer_kor = "Brak"
+                sw.Write("""" & numer_kor & """," & DateConv(rw("DTA4")) & ",")
             End If
-            sw.Write(",,""" & nazwa_skr & """,""" & nip_kh & """,""" & numer_faktury_NF & """,")
-            sw.Write("""" & adr2 & """,,""" & adr1 & """,""" & nazwa_kh & """,""" & rodzaj_km & """,""" & rodzaj_km & """,," & dat_rez & ",")
+            sw.Write(",,""" & symbol_kh & """,""" & nazwa_skr & """,""" & nazwa_kh & """,")
+            sw.Write("""" & adr2 & """,,""" & adr1 & """,""" & nip_kh & """,""" & rodzaj_km & """,""" & rodzaj_km & """,," & dat_wyst & ",")
             ' Unlike the purchase header, the second date here is DTA2 rather than DTA3.
-            sw.Write(nr_kh & "," & dat_rez & ",1,1,""Cena ostanitej dost."",")
+            sw.Write(dat_sprz & "," & dat_wyst & ",1,1,""Cena ostanitej dost."",")
 
             '   "NETTO      ";"VAT          ";"BRUTTO       ";"PRZYCHODY_NETTO";"PRZYCHODY_VAT ";"PROCENT_VAT";"FORMA_PLATNOSCI;
-            sw.Write(NFormat(laczna_kwota_faktury, "0.0000") & "," &
+            sw.Write(NFormat(laczna_kwota_netto, "0.0000") & "," &
                 NFormat(laczna_wartosc_vat, "0.0000") & "," &
-                NFormat(laczna_kwota_faktury + laczna_wartosc_vat, "0.0000") & "," &
+                NFormat(laczna_kwota_netto + laczna_wartosc_vat, "0.0000") & "," &
                 NFormat(przychody_netto, "0.0000") &
-                ",,0.0000,""" & IIf(oplacono, "przelew", "gotówka") & """,")
+                ",,0.0000,""" & IIf(przelew, "przelew", "gotówka") & """,")
             sw.Write(DateConv(rw("DTA4")))
-            If oplacono Then
+            If przelew Then
                 'ROZLICZONO_ZL;ROZLICZONO_WAL;SKONTO;RACHUNEK;RACHUNEK_OTO;ODEBRANO;UWZGLEDNIAC_PRZY_NALEZNOSCI;NUMER_RACHUNKU;
-                sw.Write(",0.0000," & NFormat(laczna_kwota_faktury + laczna_wartosc_vat, "0.0000"))
+                sw.Write(",0.0000," & NFormat(laczna_kwota_netto + laczna_wartosc_vat, "0.0000"))
             Else
-                sw.Write("," & NFormat(laczna_kwota_faktury + laczna_wartosc_vat, "0.0000"))
+                sw.Write("," & NFormat(laczna_kwota_netto + laczna_wartosc_vat, "0.0000"))
                 'ROZLICZONO_ZL;ROZLICZONO_WAL;SKONTO;RACHUNEK;RACHUNEK_OTO;ODEBRANO;UWZGLEDNIAC_PRZY_NALEZNOSCI;NUMER_RACHUNKU;
                 sw.Write(",0.0000")
             End If
@@ -322,10 +320,10 @@ Partial Public Class Form1
             sw.Write("""Szef"",,0.0000,0.0000,""PLN"",1.0000,,,,,0,0,0,,0.0000,,0.0000,")
             sw.WriteLine("""Polska"",""PL"",0")
             sw.WriteLine("")
-            Dim bbb As String
-            bbb = zapisz_zawartosc_hurt(sw, rw)
-            If bbb.Trim.Length > 0 Then
-                blad("Wystąpił błąd przy zapisie dokumentów sprzedaży numer: " & numer_dok & " Opis błędu: " & bbb, Nothing, Nothing, Nothing)
+            Dim blad_zawartosci As String
+            blad_zawartosci = zapisz_zawartosc_hurt(sw, rw)
+            If blad_zawartosci.Trim.Length > 0 Then
+                blad("Wystąpił błąd przy zapisie dokumentów sprzedaży numer: " & numer_dok & " Opis błędu: " & blad_zawartosci, Nothing, Nothing, Nothing)
                 wynik = False
             End If
         Catch ex As Exception
@@ -338,8 +336,8 @@ Partial Public Class Form1
 
     Private Function rw_rt_hurt(ByVal sw As StreamWriter, ByVal rw As DataRow, ByVal khTable As DataTable, ByVal KatDodatek As String) As Boolean
         Dim wynik As Boolean = True
-        Dim laczna_kwota_faktury, laczna_wartosc_vat, przychody_netto As Decimal
-        Dim numer_dok, nr_kh, typD_base, typD_doc, dat_doc, rodzaj_km As String
+        Dim laczna_kwota_netto, laczna_wartosc_vat, przychody_netto As Decimal
+        Dim numer_dok, dat_sprz, typD_base, typD_doc, dat_wyst, rodzaj_km As String
 
         typD_base = rw("TYPD").ToString.Trim
         Select Case typD_base
@@ -362,10 +360,10 @@ Partial Public Class Form1
                 Return False
         End Select
         numer_dok = txtConvert(ConversionProfile, "WIN", rw("NDOK").ToString.Trim)
-        dat_doc = DateConv(rw("DTA2"))
-        nr_kh = DateConv(rw("DTA3"))
+        dat_wyst = DateConv(rw("DTA2"))
+        dat_sprz = DateConv(rw("DTA3"))
 
-        If Not (suma_netto_hurt(rw, laczna_kwota_faktury) And
+        If Not (suma_netto_hurt(rw, laczna_kwota_netto) And
                 suma_vat_hurt(rw, laczna_wartosc_vat) And
                 suma_koszt_zakupu_hurt(rw, przychody_netto)) Then Return False
         Try
@@ -377,15 +375,15 @@ Partial Public Class Form1
             If numer_dok.Length = 0 Then numer_dok = "Brak numeru"
 
             sw.Write(",1,0,1,,,""" & numer_dok & """,,,,,,,,,,,,")
-            sw.Write("""" & rodzaj_km & """,""" & rodzaj_km & """,," & dat_doc & ",")
-            sw.Write(nr_kh & ",,1,1,""Cena ostanitej dost."",")
+            sw.Write("""" & rodzaj_km & """,""" & rodzaj_km & """,," & dat_wyst & ",")
+            sw.Write(dat_sprz & ",,1,1,""Cena ostanitej dost."",")
             '    "NETTO      ";"VAT          ";"BRUTTO       ";"PRZYCHODY_NETTO";"PRZYCHODY_VAT ";"PROCENT_VAT";"FORMA_PLATNOSCI;
-            sw.Write(NFormat(laczna_kwota_faktury, "0.0000") & "," &
+            sw.Write(NFormat(laczna_kwota_netto, "0.0000") & "," &
                 NFormat(laczna_wartosc_vat, "0.0000") & "," &
-                NFormat(laczna_kwota_faktury + laczna_wartosc_vat, "0.0000") & "," &
+                NFormat(laczna_kwota_netto + laczna_wartosc_vat, "0.0000") & "," &
                 NFormat(przychody_netto, "0.0000") & ",,0.0000,,")
             sw.Write(DateConv(rw("DTA4")))
-            sw.Write(",0.0000," & NFormat(laczna_kwota_faktury + laczna_wartosc_vat, "0.0000") & ",0,0,0,0,""Szef"",")
+            sw.Write(",0.0000," & NFormat(laczna_kwota_netto + laczna_wartosc_vat, "0.0000") & ",0,0,0,0,""Szef"",")
             sw.WriteLine("""Szef"",,0.0000,0.0000,""PLN"",1.0000,,,,,0,0,0,,0.0000,,0.0000,,,0")
             sw.WriteLine("")
             ' Internal stock documents carry their totals in the header only, so their content
