@@ -10,40 +10,40 @@ Partial Public Class Form1
     ''' False if writing fails; lines already written for this document stay in the stream.
     ''' </summary>
     Private Function fakt_kasa(sw As StreamWriter, rw As DataRow, khTable As DataTable, KatDodatek As String) As Boolean
-        Dim ret As Boolean = True, xnazkh, xnazwa, xadres, fromname, xnazkl, LogNO, LogDT, ogAdn, KWID, KWN As String
+        Dim ret As Boolean = True, xnip, xnazwa, xadres, xtyp, xnrkor, xnumer, xdata, xsymbol, xkategoria, xnumerPelny As String
 
         ' Only the first three characters of TYPD decide the kind: exactly "AKP" gives KP, any
         ' other value gives KW.
-        fromname = Strings.Left(rw("TYPD").ToString.Trim, 3)
+        xtyp = Strings.Left(rw("TYPD").ToString.Trim, 3)
 
-        xnazkh = txtConvert(ConversionProfile, "WIN", rw("NIPK").ToString)
-        LogNO = txtConvert(ConversionProfile, "WIN", rw("NDOK").ToString)
-        ' KWN is the number as displayed with the KP/KW prefix; LogNO stays unprefixed for the
-        ' field written later.
-        KWN = LogNO
+        xnip = txtConvert(ConversionProfile, "WIN", rw("NIPK").ToString)
+        xnumer = txtConvert(ConversionProfile, "WIN", rw("NDOK").ToString)
+        ' xnumerPelny is the number as displayed with the KP/KW prefix; xnumer stays unprefixed for
+        ' the field written later.
+        xnumerPelny = xnumer
         xnazwa = txtConvert(ConversionProfile, "WIN", rw("NZWK").ToString)
-        LogDT = DateConv(rw("DTA2"))
+        xdata = DateConv(rw("DTA2"))
         xadres = txtConvert(ConversionProfile, "WIN", rw("ADRK").ToString)
-        xnazkl = txtConvert(ConversionProfile, "WIN", rw("NDKR").ToString)
+        xnrkor = txtConvert(ConversionProfile, "WIN", rw("NDKR").ToString)
 
-        ogAdn = ustal_kh(rw, khTable, False, 0)
+        xsymbol = ustal_kh(rw, khTable, False, 0)
 
-        Dim ks As String = fromname.Substring(1, 2)
+        Dim ks As String = xtyp.Substring(1, 2)
 
         ' The same cash register symbol is written to two header fields.
-        KWID = "KASA" & KatDodatek
+        xkategoria = "KASA" & KatDodatek
 
         Try
             sw.WriteLine("[NAGLOWEK]")
-            ' An empty number is replaced before the prefix is added, so KWN is never just "KP "
-            ' or "KW ".
-            If KWN.Length = 0 Then KWN = "Brak numeru"
-            If fromname = "AKP" Then
+            ' An empty number is replaced before the prefix is added, so xnumerPelny is never just
+            ' "KP " or "KW ".
+            If xnumerPelny.Length = 0 Then xnumerPelny = "Brak numeru"
+            If xtyp = "AKP" Then
                 sw.Write("""" & "KP")
-                KWN = "KP " & KWN
+                xnumerPelny = "KP " & xnumerPelny
             Else
                 sw.Write("""" & "KW")
-                KWN = "KW " & KWN
+                xnumerPelny = "KW " & xnumerPelny
             End If
             Dim xnazwa1, xadres2 As String
             ' Names of 40 or more characters go through StringsLeftEPP with a limit of 40; shorter
@@ -70,12 +70,12 @@ Partial Public Class Form1
             End If
 
 
-            sw.Write("""" & ",1,0," & """" & KWN & """" & "," & LogDT & ",")
+            sw.Write("""" & ",1,0," & """" & xnumerPelny & """" & "," & xdata & ",")
 
             ' Type 4 is written only when name, contractor symbol and NIP are all blank. Any one
             ' of them gives type 1.
             If ((xnazwa1.Trim.Length = 0) _
-                    And (ogAdn.Trim.Length = 0) And (xnazkh.Trim.Length = 0)) Then
+                    And (xsymbol.Trim.Length = 0) And (xnip.Trim.Length = 0)) Then
                 sw.Write("4,")
             Else
                 sw.Write("1,")
@@ -83,8 +83,8 @@ Partial Public Class Form1
 
             ' Each value is quoted only when it is not blank and is left empty otherwise. The
             ' commas are always written, so field positions stay fixed.
-            sw.Write(IIf(ogAdn.Trim.Length > 0, """" & ogAdn & """", "") + "," + IIf(xnazwa1.Trim.Length > 0, """" & xnazwa1 & """", "") + "," + IIf(xnazwa.Trim.Length > 0, """" & xnazwa & """", "") + ",")
-            sw.Write(IIf(xadres2.Trim.Length > 0, """" & xadres2 & """", "") + ",," + IIf(xadres.Trim.Length > 0, """" & xadres & """", "") + "," + IIf(xnazkh.Trim.Length > 0, """" & xnazkh & """", "") + ",,,,,,18991230000000,,,,,,,,,,,,,,,," + Chr(34) + KWID + Chr(34) + "," + Chr(34) + KWID + Chr(34) + "," + Chr(34) + LogNO + Chr(34) + ",1," + LogDT + ",,,")
+            sw.Write(IIf(xsymbol.Trim.Length > 0, """" & xsymbol & """", "") + "," + IIf(xnazwa1.Trim.Length > 0, """" & xnazwa1 & """", "") + "," + IIf(xnazwa.Trim.Length > 0, """" & xnazwa & """", "") + ",")
+            sw.Write(IIf(xadres2.Trim.Length > 0, """" & xadres2 & """", "") + ",," + IIf(xadres.Trim.Length > 0, """" & xadres & """", "") + "," + IIf(xnip.Trim.Length > 0, """" & xnip & """", "") + ",,,,,,18991230000000,,,,,,,,,,,,,,,," + Chr(34) + xkategoria + Chr(34) + "," + Chr(34) + xkategoria + Chr(34) + "," + Chr(34) + xnumer + Chr(34) + ",1," + xdata + ",,,")
 
 
             ' The amount is always written as a positive value in two fields; whether it is a
@@ -95,7 +95,7 @@ Partial Public Class Form1
             sw.WriteLine("")
 
         Catch ex As Exception
-            MsgBox("Wystąpił błąd przy zapisie dokumentów kasy numer: " & KWN & " Opis błędu: " & ex.Message, MsgBoxStyle.Critical, "Mitaria GT")
+            MsgBox("Wystąpił błąd przy zapisie dokumentów kasy numer: " & xnumerPelny & " Opis błędu: " & ex.Message, MsgBoxStyle.Critical, "Mitaria GT")
             ret = False
 
         End Try
