@@ -101,13 +101,13 @@ Partial Public Class Form1
         Dim str As String = ""
 
         Dim muj_DokType As String, muj_NrDokOryg As String, muj_NrSeriiDruku As String, muj_NrFaktury As String, muj_Kor_NrDok As String, muj_Kor_PrzyczynaKorekty As String
-        Dim muj_Rabat_Dodatkowy As String, muj_Symbol_Grupy_Oddzialowy As String, muj_Descriptions1 As String, muj_SourceMod As String, muj_UserMod2 As String, muj_UserAcceptanc2 As String, muj_Source As String, muj_NrKURS As String
-        Dim muj_User As String, muj_BrutToNetto_Trans As String, muj_BrutToNetto_Zak As String, muj_CenaOstDost As String, muj_PozUwagi As String, muj_TerminPlatnosci As String
-        Dim muj_Receptura As String, muj_VatZaplac As String, muj_Uwagi As String, muj_MagNr As String, muj_Notes_Obsolete As String
-        Dim muj_ZaplconoKarta_Nazwa As String, muj_ZaplconoKarta_NrDokumentu As String, muj_Spedytor_Symbol As String, muj_ZaplaconoKarta_Nazwa_Wystawcy As String, muj_UserRemoval2 As String, muj_UwagiPobranie As String, muj_VATRaport_nr As String
+        Dim muj_MagazynDocelowy As String, muj_Kh_Symbol As String, muj_Kh_NazwaSkrocona As String, muj_Kh_NazwaPelna As String, muj_Kh_Miasto As String, muj_Kh_KodP As String, muj_Kh_Adres As String, muj_Kh_NIP As String
+        Dim muj_Kategoria As String, muj_KategoriaPodtytul As String, muj_MiejsceWystawienia As String, muj_CenaOstDost As String, muj_RabatNazwa As String, muj_FormaPlatnosci As String
+        Dim muj_Wystawil As String, muj_Odebral As String, muj_PodstawaWydania As String, muj_Waluta As String, muj_Uwagi As String
+        Dim muj_Komentarz As String, muj_Podtytul As String, muj_Nieuzywane As String, muj_ZaplaconoKarta_Nazwa As String, muj_Kredyt_Nazwa As String, muj_Kh_Kraj As String, muj_Kh_PrefiksUE As String
         Dim tNettoVal As Decimal, tVatVal As Decimal, tBruttoVal As Decimal, BaseVAL As Decimal
-        Dim muj_WartDod As Decimal, muj_BruttoDoZaplaty As Decimal, muj_Do_zaplaty As Decimal, muj_VatNaliczony As Decimal, muj_Kurs As Decimal, muj_WalutaCalkowitaKwNetto As Decimal, muj_ZaplaconoKartaWartosc As Decimal, muj_ZaplaconoPrzelew As Decimal
-        Dim muj_UserZal As Byte, muj_UserMod As Byte, muj_NieUwzgledniajWMagazynie As Byte, muj_CechaUzytkownika_StatusWyslij As Byte, muj_PobraniePrzelewWymagane As Byte, muj_KZaplaconoBySed As Byte
+        Dim muj_RabatProcent As Decimal, muj_Zaplacono As Decimal, muj_Do_zaplaty As Decimal, muj_OpakowaniaWydane As Decimal, muj_OpakowaniaZwrocone As Decimal, muj_Kurs As Decimal, muj_ZaplaconoKartaWartosc As Decimal, muj_Kredyt_Kwota As Decimal
+        Dim muj_StatusDok As Byte, muj_StatusFiskalny As Byte, muj_Import As Byte, muj_Eksport As Byte, muj_RodzajTransakcji As Byte, muj_Kh_Unijny As Byte
         Dim muj_Numer_wewnetrzny_k As Integer, muj_Kor_Data As Date
 
         Try
@@ -250,8 +250,8 @@ Partial Public Class Form1
             ' The type symbol is cut to 3 characters, so FWN and KWO fit but a longer GTSTyp is
             ' truncated.
             muj_DokType = Lewo(muj_DokType, 3)
-            muj_UserZal = 1
-            muj_UserMod = DokPoz.StatusFiskalny
+            muj_StatusDok = 1
+            muj_StatusFiskalny = DokPoz.StatusFiskalny
             ' If the composed text does not parse as an Integer, the internal number falls back to
             ' 1.
             If Not Integer.TryParse(DokPoz.DataWyst.ToString("yyMM") & DokPoz.Id.ToString("000000"), tID) Then tID = 1
@@ -266,56 +266,56 @@ Partial Public Class Form1
             muj_Kor_Data = If(DokPoz.CzyKorekta, DokPoz.KorData, #1/1/1900#)
             muj_Kor_PrzyczynaKorekty = Lewo(komurka_PozUwagi, 30)
             ' The "MAG" marker is set only for type 9.
-            muj_Rabat_Dodatkowy = Lewo(If(DokPoz.GTTyp = 9, "MAG", ""), 3)
+            muj_MagazynDocelowy = Lewo(If(DokPoz.GTTyp = 9, "MAG", ""), 3)
             ' When Kontrahent is Nothing, every counterparty field below is written empty.
-            muj_Symbol_Grupy_Oddzialowy = Lewo(If(DokPoz.Kontrahent IsNot Nothing, DokPoz.Kontrahent.Symbol, ""), 20)
-            muj_Descriptions1 = Lewo(If(DokPoz.Kontrahent IsNot Nothing, DokPoz.Kontrahent.Nazwa, ""), 40)
-            muj_SourceMod = Lewo(If(DokPoz.Kontrahent IsNot Nothing, DokPoz.Kontrahent.Nazwa, ""), 255)   'nazwa kontrahenta z kartoteki
-            muj_UserMod2 = Lewo(If(DokPoz.Kontrahent IsNot Nothing, DokPoz.Kontrahent.Miasto, ""), 30)    'miasto kontrahenta z kartoteki
-            muj_UserAcceptanc2 = Lewo(If(DokPoz.Kontrahent IsNot Nothing, DokPoz.Kontrahent.KodP, ""), 6)
-            muj_Source = Lewo(If(DokPoz.Kontrahent IsNot Nothing, DokPoz.Kontrahent.Adres, ""), 50)
-            muj_NrKURS = Lewo(If(DokPoz.Kontrahent IsNot Nothing, DokPoz.Kontrahent.NIP, ""), 20)
-            muj_User = Lewo(DokPoz.Kategoria, 30)
-            muj_BrutToNetto_Trans = Lewo("", 50)
-            muj_BrutToNetto_Zak = Lewo("MIASTO", 30)
+            muj_Kh_Symbol = Lewo(If(DokPoz.Kontrahent IsNot Nothing, DokPoz.Kontrahent.Symbol, ""), 20)
+            muj_Kh_NazwaSkrocona = Lewo(If(DokPoz.Kontrahent IsNot Nothing, DokPoz.Kontrahent.Nazwa, ""), 40)
+            muj_Kh_NazwaPelna = Lewo(If(DokPoz.Kontrahent IsNot Nothing, DokPoz.Kontrahent.Nazwa, ""), 255)   'nazwa kontrahenta z kartoteki
+            muj_Kh_Miasto = Lewo(If(DokPoz.Kontrahent IsNot Nothing, DokPoz.Kontrahent.Miasto, ""), 30)    'miasto kontrahenta z kartoteki
+            muj_Kh_KodP = Lewo(If(DokPoz.Kontrahent IsNot Nothing, DokPoz.Kontrahent.KodP, ""), 6)
+            muj_Kh_Adres = Lewo(If(DokPoz.Kontrahent IsNot Nothing, DokPoz.Kontrahent.Adres, ""), 50)
+            muj_Kh_NIP = Lewo(If(DokPoz.Kontrahent IsNot Nothing, DokPoz.Kontrahent.NIP, ""), 20)
+            muj_Kategoria = Lewo(DokPoz.Kategoria, 30)
+            muj_KategoriaPodtytul = Lewo("", 50)
+            muj_MiejsceWystawienia = Lewo("MIASTO", 30)
             tDataWystawienia = DokPoz.DataWyst
             tDataSprzedazy = DokPoz.DataSprzedazy
             tDataOtrzymania = DokPoz.DataOtrzym
             tPozEVatOd = 1
             tTypDok = 1
             muj_CenaOstDost = Lewo("Cena ostatniej dost.", 20)
-            muj_PozUwagi = Lewo("", 30)
-            muj_WartDod = 0
-            muj_TerminPlatnosci = Lewo(DokPoz.FormaPlatnosci, 30)
+            muj_RabatNazwa = Lewo("", 30)
+            muj_RabatProcent = 0
+            muj_FormaPlatnosci = Lewo(DokPoz.FormaPlatnosci, 30)
             tTerminPlatnosci = DokPoz.TerminPlatnosci
             ' The paid amount is cash plus card. The amount due is always the Trans gross, even
             ' for purchase types.
-            muj_BruttoDoZaplaty = DokPoz.ZaplaconoGotowka + DokPoz.ZaplaconoKarta
+            muj_Zaplacono = DokPoz.ZaplaconoGotowka + DokPoz.ZaplaconoKarta
             muj_Do_zaplaty = DokPoz.sumBruttoTrans
             tPozZaplacono = 0
             tPozPobranie = 0
             tPozDoPrzeniesienia = 0
-            muj_Receptura = Lewo("Konwerter-LorvoVia", 35)
-            muj_VatZaplac = Lewo("Konwerter-LorvoVia", 35)
-            muj_Uwagi = Lewo("", 35)
-            muj_VatNaliczony = 0
-            muj_Kurs = 0
-            muj_MagNr = Lewo("PLN", 3)
-            muj_WalutaCalkowitaKwNetto = 1
-            muj_Notes_Obsolete = Lewo(DokPoz.Uwagi, 255)
-            muj_ZaplconoKarta_Nazwa = Lewo("", 50)
-            muj_ZaplconoKarta_NrDokumentu = Lewo("", 50)
-            muj_Spedytor_Symbol = Nothing
-            muj_NieUwzgledniajWMagazynie = 0
-            muj_CechaUzytkownika_StatusWyslij = 0
-            muj_PobraniePrzelewWymagane = 0
-            muj_ZaplaconoKarta_Nazwa_Wystawcy = Lewo(DokPoz.ZaplaconoKartaNazwaKarty, 50)
+            muj_Wystawil = Lewo("Konwerter-LorvoVia", 35)
+            muj_Odebral = Lewo("Konwerter-LorvoVia", 35)
+            muj_PodstawaWydania = Lewo("", 35)
+            muj_OpakowaniaWydane = 0
+            muj_OpakowaniaZwrocone = 0
+            muj_Waluta = Lewo("PLN", 3)
+            muj_Kurs = 1
+            muj_Uwagi = Lewo(DokPoz.Uwagi, 255)
+            muj_Komentarz = Lewo("", 50)
+            muj_Podtytul = Lewo("", 50)
+            muj_Nieuzywane = Nothing
+            muj_Import = 0
+            muj_Eksport = 0
+            muj_RodzajTransakcji = 0
+            muj_ZaplaconoKarta_Nazwa = Lewo(DokPoz.ZaplaconoKartaNazwaKarty, 50)
             muj_ZaplaconoKartaWartosc = DokPoz.ZaplaconoKarta
-            muj_UserRemoval2 = Lewo("", 50)
-            muj_ZaplaconoPrzelew = 0
-            muj_UwagiPobranie = Lewo("", 50)
-            muj_VATRaport_nr = Lewo("", 20)
-            muj_KZaplaconoBySed = 0
+            muj_Kredyt_Nazwa = Lewo("", 50)
+            muj_Kredyt_Kwota = 0
+            muj_Kh_Kraj = Lewo("", 50)
+            muj_Kh_PrefiksUE = Lewo("", 20)
+            muj_Kh_Unijny = 0
 
             SW.WriteLine("[NAGLOWEK]")
 
@@ -323,16 +323,16 @@ Partial Public Class Form1
             ' block. The field after the date is "4" without a counterparty and "1" with one.
             If DokPoz.GTTyp = 17 Or DokPoz.GTTyp = 18 Then
                 SW.Write(QuoteCsvValue(muj_DokType) & ",1," & muj_Numer_wewnetrzny_k.ToString & "," & QuoteCsvValue(muj_NrFaktury) & "," & DateConv(tDataWystawienia) & "," & If(DokPoz.Kontrahent Is Nothing, "4", "1") & ",")
-                SW.Write(QuoteCsvValue(muj_Symbol_Grupy_Oddzialowy) & "," & QuoteCsvValue(muj_Descriptions1) & "," & QuoteCsvValue(muj_SourceMod) & "," & QuoteCsvValue(muj_UserMod2) & "," & QuoteCsvValue(muj_UserAcceptanc2) & "," & QuoteCsvValue(muj_Source) & ",")
-                SW.Write(QuoteCsvValue(muj_NrKURS) & ",,,,,,18991230000000,,,,,,,,,,,,,,,," & QuoteCsvValue(muj_User) & "," & QuoteCsvValue(muj_BrutToNetto_Trans) & "," & QuoteCsvValue(komurka_Cechy) & ",1," & DateConv(tDataWystawienia) & ",,,")
+                SW.Write(QuoteCsvValue(muj_Kh_Symbol) & "," & QuoteCsvValue(muj_Kh_NazwaSkrocona) & "," & QuoteCsvValue(muj_Kh_NazwaPelna) & "," & QuoteCsvValue(muj_Kh_Miasto) & "," & QuoteCsvValue(muj_Kh_KodP) & "," & QuoteCsvValue(muj_Kh_Adres) & ",")
+                SW.Write(QuoteCsvValue(muj_Kh_NIP) & ",,,,,,18991230000000,,,,,,,,,,,,,,,," & QuoteCsvValue(muj_Kategoria) & "," & QuoteCsvValue(muj_KategoriaPodtytul) & "," & QuoteCsvValue(komurka_Cechy) & ",1," & DateConv(tDataWystawienia) & ",,,")
                 ' The net amount fills both amount columns, since these documents carry no VAT.
                 SW.WriteLine(NFormat(tNettoVal, "0.0000") & "," & NFormat(tNettoVal, "0.0000") & ",0,,,,""Tomasz Przykładowy"", ""Anna Testowa"",""KAS"", ""Kasa główna"",,,,,0")
             Else
                 ' Daily reports 68 and 69 use the issue date for all three date columns and write
                 ' their own VAT block from the Trans amounts.
                 If DokPoz.GTTyp = 68 Or DokPoz.GTTyp = 69 Then
-                    SW.Write(QuoteCsvValue(muj_DokType) & ",1," & QuoteCsvValue(muj_NrFaktury) & "," & QuoteCsvValue(muj_User) & "," & QuoteCsvValue(muj_BrutToNetto_Trans) & "," & DateConv(tDataWystawienia) & "," & DateConv(tDataWystawienia) & "," & DateConv(tDataWystawienia) & ",")
-                    SW.WriteLine(NFormat(tNettoVal, "0.0000") & "," & NFormat(tVatVal, "0.0000") & "," & NFormat(tBruttoVal, "0.0000") & "," & QuoteCsvValue(muj_Notes_Obsolete) & ",""Raport z dnia"",0,,0.0000,0,,")
+                    SW.Write(QuoteCsvValue(muj_DokType) & ",1," & QuoteCsvValue(muj_NrFaktury) & "," & QuoteCsvValue(muj_Kategoria) & "," & QuoteCsvValue(muj_KategoriaPodtytul) & "," & DateConv(tDataWystawienia) & "," & DateConv(tDataWystawienia) & "," & DateConv(tDataWystawienia) & ",")
+                    SW.WriteLine(NFormat(tNettoVal, "0.0000") & "," & NFormat(tVatVal, "0.0000") & "," & NFormat(tBruttoVal, "0.0000") & "," & QuoteCsvValue(muj_Uwagi) & ",""Raport z dnia"",0,,0.0000,0,,")
                     SW.WriteLine("") : SW.WriteLine("[ZAWARTOSC]")
                     For Each kv As cKwoty In DokPoz.KwotyVAT
                         If Not String.IsNullOrEmpty(kv.StawkaVATSym) Then
@@ -348,13 +348,13 @@ Partial Public Class Form1
                     ' The field order of this row is the layout of the header record and must not
                     ' change. Each Write call continues the same line, and only the last one ends
                     ' it.
-                    SW.Write(QuoteCsvValue(muj_DokType) & "," & muj_UserZal.ToString & "," & muj_UserMod.ToString & "," & muj_Numer_wewnetrzny_k.ToString & "," & QuoteCsvValue(muj_NrDokOryg) & "," & QuoteCsvValue(muj_NrSeriiDruku) & "," & QuoteCsvValue(muj_NrFaktury) & "," & QuoteCsvValue(muj_Kor_NrDok) & ",")
-                    SW.Write(DateConv(muj_Kor_Data) & "," & QuoteCsvValue(muj_Kor_PrzyczynaKorekty) & "," & QuoteCsvValue(muj_Rabat_Dodatkowy) & "," & QuoteCsvValue(muj_Symbol_Grupy_Oddzialowy) & "," & QuoteCsvValue(muj_Descriptions1) & "," & QuoteCsvValue(muj_SourceMod) & "," & QuoteCsvValue(muj_UserMod2) & "," & QuoteCsvValue(muj_UserAcceptanc2) & "," & QuoteCsvValue(muj_Source) & ",")
-                    SW.Write(QuoteCsvValue(muj_NrKURS) & "," & QuoteCsvValue(muj_User) & "," & QuoteCsvValue(muj_BrutToNetto_Trans) & "," & QuoteCsvValue(muj_BrutToNetto_Zak) & "," & DateConv(tDataWystawienia) & "," & DateConv(tDataSprzedazy) & "," & DateConv(tDataOtrzymania) & "," & tPozEVatOd.ToString & "," & tTypDok.ToString & ",")
-                    SW.Write(QuoteCsvValue(muj_CenaOstDost) & "," & NFormat(tNettoVal, "0.0000") & "," & NFormat(tVatVal, "0.0000") & "," & NFormat(tBruttoVal, "0.0000") & "," & NFormat(BaseVAL, "0.0000") & "," & QuoteCsvValue(muj_PozUwagi) & "," & NFormat(muj_WartDod, "0.0000") & "," & QuoteCsvValue(muj_TerminPlatnosci) & "," & DateConv(tTerminPlatnosci) & ",")
-                    SW.Write(NFormat(muj_BruttoDoZaplaty, "0.0000") & "," & NFormat(muj_Do_zaplaty, "0.0000") & "," & tPozZaplacono.ToString & "," & tPozPobranie.ToString & "," & tPozDoPrzeniesienia.ToString & "," & nr_Typu_Dok.ToString & "," & QuoteCsvValue(muj_Receptura) & "," & QuoteCsvValue(muj_VatZaplac) & "," & QuoteCsvValue(muj_Uwagi) & ",")
-                    SW.Write(NFormat(muj_VatNaliczony, "0.0000") & "," & NFormat(muj_Kurs, "0.0000") & "," & QuoteCsvValue(muj_MagNr) & "," & NFormat(muj_WalutaCalkowitaKwNetto, "0.0000") & "," & QuoteCsvValue(muj_Notes_Obsolete) & "," & QuoteCsvValue(muj_ZaplconoKarta_Nazwa) & "," & QuoteCsvValue(muj_ZaplconoKarta_NrDokumentu) & "," & QuoteCsvValue(muj_Spedytor_Symbol) & "," & muj_NieUwzgledniajWMagazynie.ToString & "," & muj_CechaUzytkownika_StatusWyslij.ToString & "," & muj_PobraniePrzelewWymagane.ToString & ",")
-                    SW.WriteLine(QuoteCsvValue(muj_ZaplaconoKarta_Nazwa_Wystawcy) & "," & NFormat(muj_ZaplaconoKartaWartosc, "0.0000") & "," & QuoteCsvValue(muj_UserRemoval2) & "," & NFormat(muj_ZaplaconoPrzelew, "0.0000") & "," & QuoteCsvValue(muj_UwagiPobranie) & "," & QuoteCsvValue(muj_VATRaport_nr) & "," & muj_KZaplaconoBySed.ToString)
+                    SW.Write(QuoteCsvValue(muj_DokType) & "," & muj_StatusDok.ToString & "," & muj_StatusFiskalny.ToString & "," & muj_Numer_wewnetrzny_k.ToString & "," & QuoteCsvValue(muj_NrDokOryg) & "," & QuoteCsvValue(muj_NrSeriiDruku) & "," & QuoteCsvValue(muj_NrFaktury) & "," & QuoteCsvValue(muj_Kor_NrDok) & ",")
+                    SW.Write(DateConv(muj_Kor_Data) & "," & QuoteCsvValue(muj_Kor_PrzyczynaKorekty) & "," & QuoteCsvValue(muj_MagazynDocelowy) & "," & QuoteCsvValue(muj_Kh_Symbol) & "," & QuoteCsvValue(muj_Kh_NazwaSkrocona) & "," & QuoteCsvValue(muj_Kh_NazwaPelna) & "," & QuoteCsvValue(muj_Kh_Miasto) & "," & QuoteCsvValue(muj_Kh_KodP) & "," & QuoteCsvValue(muj_Kh_Adres) & ",")
+                    SW.Write(QuoteCsvValue(muj_Kh_NIP) & "," & QuoteCsvValue(muj_Kategoria) & "," & QuoteCsvValue(muj_KategoriaPodtytul) & "," & QuoteCsvValue(muj_MiejsceWystawienia) & "," & DateConv(tDataWystawienia) & "," & DateConv(tDataSprzedazy) & "," & DateConv(tDataOtrzymania) & "," & tPozEVatOd.ToString & "," & tTypDok.ToString & ",")
+                    SW.Write(QuoteCsvValue(muj_CenaOstDost) & "," & NFormat(tNettoVal, "0.0000") & "," & NFormat(tVatVal, "0.0000") & "," & NFormat(tBruttoVal, "0.0000") & "," & NFormat(BaseVAL, "0.0000") & "," & QuoteCsvValue(muj_RabatNazwa) & "," & NFormat(muj_RabatProcent, "0.0000") & "," & QuoteCsvValue(muj_FormaPlatnosci) & "," & DateConv(tTerminPlatnosci) & ",")
+                    SW.Write(NFormat(muj_Zaplacono, "0.0000") & "," & NFormat(muj_Do_zaplaty, "0.0000") & "," & tPozZaplacono.ToString & "," & tPozPobranie.ToString & "," & tPozDoPrzeniesienia.ToString & "," & nr_Typu_Dok.ToString & "," & QuoteCsvValue(muj_Wystawil) & "," & QuoteCsvValue(muj_Odebral) & "," & QuoteCsvValue(muj_PodstawaWydania) & ",")
+                    SW.Write(NFormat(muj_OpakowaniaWydane, "0.0000") & "," & NFormat(muj_OpakowaniaZwrocone, "0.0000") & "," & QuoteCsvValue(muj_Waluta) & "," & NFormat(muj_Kurs, "0.0000") & "," & QuoteCsvValue(muj_Uwagi) & "," & QuoteCsvValue(muj_Komentarz) & "," & QuoteCsvValue(muj_Podtytul) & "," & QuoteCsvValue(muj_Nieuzywane) & "," & muj_Import.ToString & "," & muj_Eksport.ToString & "," & muj_RodzajTransakcji.ToString & ",")
+                    SW.WriteLine(QuoteCsvValue(muj_ZaplaconoKarta_Nazwa) & "," & NFormat(muj_ZaplaconoKartaWartosc, "0.0000") & "," & QuoteCsvValue(muj_Kredyt_Nazwa) & "," & NFormat(muj_Kredyt_Kwota, "0.0000") & "," & QuoteCsvValue(muj_Kh_Kraj) & "," & QuoteCsvValue(muj_Kh_PrefiksUE) & "," & muj_Kh_Unijny.ToString)
                 End If
                 SW.WriteLine("")
                 SW.WriteLine("[ZAWARTOSC]")
