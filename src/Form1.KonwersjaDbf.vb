@@ -48,7 +48,7 @@ Partial Public Class Form1
         Dim lpk As String
         Dim wewnk As String
         Dim lpv As Integer = -1
-        Dim subX, subXX As XmlNode
+        Dim xAdres, xRachunek As XmlNode
         Dim TymcKh As Counterparty
         Dim CntFirm As Integer = 1
         Dim CountFirm As Integer = XLFirmy.ChildNodes.Count - 1
@@ -63,18 +63,18 @@ Partial Public Class Form1
                 czyosoba = FindDataXml(ItemX, "czy-osobowa")
                 TymcKh.NIP = FindDataXml(ItemX, "nip")
                 TymcKh.Regon = FindDataXml(ItemX, "regon")
-                subX = FindDataSubXml(ItemX, "adres-telefon")
-                subXX = FindDataSubXml(ItemX, "rachunek")
-                If subX IsNot Nothing Then
-                    TymcKh.Adres = FindDataXml(subX, "adres")
-                    TymcKh.KodP = FindDataXml(subX, "kod-pocztowy")
-                    TymcKh.Miasto = FindDataXml(subX, "miejscowosc")
-                    TymcKh.Tel = FindDataXml(subX, "telefon")
-                    TymcKh.Fax = FindDataXml(subX, "fax")
+                xAdres = FindDataSubXml(ItemX, "adres-telefon")
+                xRachunek = FindDataSubXml(ItemX, "rachunek")
+                If xAdres IsNot Nothing Then
+                    TymcKh.Adres = FindDataXml(xAdres, "adres")
+                    TymcKh.KodP = FindDataXml(xAdres, "kod-pocztowy")
+                    TymcKh.Miasto = FindDataXml(xAdres, "miejscowosc")
+                    TymcKh.Tel = FindDataXml(xAdres, "telefon")
+                    TymcKh.Fax = FindDataXml(xAdres, "fax")
                 End If
-                If subXX IsNot Nothing Then
-                    TymcKh.Konto = FindDataXml(subXX, "konto")
-                    TymcKh.Bank = FindDataXml(subXX, "bank")
+                If xRachunek IsNot Nothing Then
+                    TymcKh.Konto = FindDataXml(xRachunek, "konto")
+                    TymcKh.Bank = FindDataXml(xRachunek, "bank")
                 End If
                 ' An account without a bank name gets the generic name Bank.
                 If Not String.IsNullOrEmpty(TymcKh.Konto) Then

@@ -22,8 +22,8 @@ Partial Public Class Form1
         WynikPrzetwarzania = True
 
         Dim DocGT As Document
-        Dim CzyKoregowae, DocIdStr, KhNazwa, DocTyp, PartNazwa, AdresPartnera,
-            DocGodz, CechaName, CechaValue, VatRateSymbol, DocOpis,
+        Dim CzyKorektaStr, DocIdStr, KhIdStr, DocTyp, SprzedawcaIdStr, NabywcaIdStr,
+            DocTypOryg, CechaName, CechaValue, VatRateSymbol, DocOpis,
             StawkaVat, StatusFiskalny As String
 
         ' Example: checked with " mag1 " gives "_MAG1", making the purchase category "ZAKUP_MAG1".
@@ -31,7 +31,7 @@ Partial Public Class Form1
         Dim doKategorii As String = CStr(IIf(ch_kategoriaMag.Checked, "_" & MagTextBox.Text.Trim.ToUpper, ""))
 
         Dim DocumentDate As Date
-        Dim DocWartNetto, DokStawkaVat As Decimal
+        Dim DocKwota, DokStawkaVat As Decimal
         Dim ContractorId, RecipientId As Integer
         Dim oblDok As Boolean
         Dim tmpKwoty As cKwoty
@@ -65,14 +65,14 @@ Partial Public Class Form1
                     (Not podsumow Is Nothing AndAlso podsumow.ChildNodes.Count > 0) AndAlso
                     (Not kwotyVAT Is Nothing AndAlso kwotyVAT.ChildNodes.Count > 0) Then
 
-                    ' DocGodz keeps the type as read; DocTyp may be relabelled below.
-                    DocGodz = FindDataXml(naglowek, "typ-dokumentu")
+                    ' DocTypOryg keeps the type as read; DocTyp may be relabelled below.
+                    DocTypOryg = FindDataXml(naglowek, "typ-dokumentu")
                     ' ******************************   ustalenie typu dokumentu fiskalne lub nie
-                    DocTyp = DocGodz
+                    DocTyp = DocTypOryg
                     Dim nrDok = FindDataXml(naglowek, "nr-dokumentu")
                     FindDataXmlType(naglowek, "data-wystawienia", DocumentDate, Str2DateEnum.yyyymmdd)
 
-                    fmLogRes.f(DocGodz & " Nr: " & nrDok & " " & dt2str(DocumentDate, Daty2StrEnum.Dt2StrPolska) & "....")
+                    fmLogRes.f(DocTypOryg & " Nr: " & nrDok & " " & dt2str(DocumentDate, Daty2StrEnum.Dt2StrPolska) & "....")
 
                     If DocTyp.ToUpper = "SBKF" Or DocTyp.ToUpper = "KBKF" Then
                         ' Fiscal receipts SBKF and their corrections KBKF are folded into one
@@ -103,7 +103,7 @@ Partial Public Class Form1
                         oblDok = True
                     End If
                     ' ustalenie id dokumentu
-                    If DocGodz <> "KBKN" AndAlso DocGodz <> "KBKF" Then
+                    If DocTypOryg <> "KBKN" AndAlso DocTypOryg <> "KBKF" Then
                         DocGT.WewnId = FindDataXml(naglowek, "wewn-ident")
                         DocGT.RodzajDok = FindDataXml(naglowek, "rodzaj-dokumentu")
                         DocGT.NrDok = nrDok
@@ -111,7 +111,7 @@ Partial Public Class Form1
                     End If
                     DocGT.TypDok = DocTyp
 
-                    CzyKoregowae = FindDataXml(naglowek, "czy-korekta")
+                    CzyKorektaStr = FindDataXml(naglowek, "czy-korekta")
 
                     DocGT.DataWyst = DocumentDate
 
@@ -120,9 +120,9 @@ Partial Public Class Form1
                     ' pobranie daty sprzedaży, jezeli jest to data wystawienia nie ma potrzeby go wypełniać
                     FindDataXmlType(naglowek, "data-sprzedazy", DocGT.DataSprzedazy, Str2DateEnum.yyyymmdd)
 
-                    KhNazwa = FindDataXml(naglowek, "kontrahent")
-                    PartNazwa = FindDataXml(naglowek, "sprzedawca")
-                    AdresPartnera = FindDataXml(naglowek, "nabywca")
+                    KhIdStr = FindDataXml(naglowek, "kontrahent")
+                    SprzedawcaIdStr = FindDataXml(naglowek, "sprzedawca")
+                    NabywcaIdStr = FindDataXml(naglowek, "nabywca")
                     DocGT.Uwagi = FindDataXml(naglowek, "uwagi")
                     StatusFiskalny = FindDataXml(naglowek, "status-fiskalny")
                     Dim FormaPlatnosci = FindDataSubXml(naglowek, "forma-platnosci")
@@ -139,8 +139,8 @@ Partial Public Class Form1
 
                     ' Both the flag (TRUE or T, any case) and a non-empty naglowek-kor are needed.
                     ' Otherwise CzyKorekta is not set here.
-                    If String.Compare(CzyKoregowae.ToUpper, "TRUE") = 0 OrElse
-                    String.Compare(CzyKoregowae.ToUpper, "T") = 0 Then
+                    If String.Compare(CzyKorektaStr.ToUpper, "TRUE") = 0 OrElse
+                    String.Compare(CzyKorektaStr.ToUpper, "T") = 0 Then
                         If Not Korekta Is Nothing AndAlso Korekta.ChildNodes.Count > 0 Then
                             'dekretacja korekcji
                             DocGT.CzyKorekta = True
@@ -155,13 +155,13 @@ Partial Public Class Form1
 
                     ' -1 marks "no contractor". It is set explicitly because a failed TryParse
                     ' would leave 0.
-                    If String.IsNullOrEmpty(KhNazwa) OrElse Not IsNumeric(KhNazwa) OrElse Not Integer.TryParse(KhNazwa, ContractorId) Then ContractorId = -1
+                    If String.IsNullOrEmpty(KhIdStr) OrElse Not IsNumeric(KhIdStr) OrElse Not Integer.TryParse(KhIdStr, ContractorId) Then ContractorId = -1
 
                     ' If both seller and buyer are numeric, the buyer wins. Integer.TryParse
                     ' writes 0 when it fails, so numeric text such as "12.5" leaves RecipientId at
                     ' 0, not -1.
-                    If Not String.IsNullOrEmpty(PartNazwa) AndAlso IsNumeric(PartNazwa) Then Integer.TryParse(PartNazwa, RecipientId)
-                    If Not String.IsNullOrEmpty(AdresPartnera) AndAlso IsNumeric(AdresPartnera) Then Integer.TryParse(AdresPartnera, RecipientId)
+                    If Not String.IsNullOrEmpty(SprzedawcaIdStr) AndAlso IsNumeric(SprzedawcaIdStr) Then Integer.TryParse(SprzedawcaIdStr, RecipientId)
+                    If Not String.IsNullOrEmpty(NabywcaIdStr) AndAlso IsNumeric(NabywcaIdStr) Then Integer.TryParse(NabywcaIdStr, RecipientId)
 
                     If String.IsNullOrEmpty(DocIdStr) OrElse Not IsNumeric(DocIdStr) OrElse Not Integer.TryParse(DocIdStr, DocId) Then DocId = -1
 
@@ -231,11 +231,11 @@ Partial Public Class Form1
                                 StawkaVat = FindDataXml(kwota, "stawka-vat")
                                 VatRateSymbol = StawkaVat
                                 DocOpis = FindDataXml(kwota, "opis")
-                                DocWartNetto = 0
+                                DocKwota = 0
                                 DokStawkaVat = 0
 
                                 If Not String.IsNullOrEmpty(CechaValue) Then
-                                    Decimal.TryParse(CechaValue, DocWartNetto)
+                                    Decimal.TryParse(CechaValue, DocKwota)
                                 End If
 
                                 If Not String.IsNullOrEmpty(StawkaVat) Then
@@ -274,12 +274,12 @@ Partial Public Class Form1
                                     tmpKwoty.StawkaVAT = DokStawkaVat
                                     ' pobranie wartości
 
-                                    If StrComp(CechaName, "kwd-netto-zakupu-" & StawkaVat) = 0 Then tmpKwoty.NettoZakup += DocWartNetto
-                                    If StrComp(CechaName, "kwd-vat-zakupu-" & StawkaVat) = 0 Then tmpKwoty.VATZakup += DocWartNetto
-                                    If StrComp(CechaName, "kwd-brutto-zakupu-" & StawkaVat) = 0 Then tmpKwoty.BruttoZakup += DocWartNetto
-                                    If StrComp(CechaName, "kwd-netto-transakcji-" & StawkaVat) = 0 Then tmpKwoty.NettoTrans += DocWartNetto
-                                    If StrComp(CechaName, "kwd-vat-transakcji-" & StawkaVat) = 0 Then tmpKwoty.VATTrans += DocWartNetto
-                                    If StrComp(CechaName, "kwd-brutto-transakcji-" & StawkaVat) = 0 Then tmpKwoty.BruttoTrans += DocWartNetto
+                                    If StrComp(CechaName, "kwd-netto-zakupu-" & StawkaVat) = 0 Then tmpKwoty.NettoZakup += DocKwota
+                                    If StrComp(CechaName, "kwd-vat-zakupu-" & StawkaVat) = 0 Then tmpKwoty.VATZakup += DocKwota
+                                    If StrComp(CechaName, "kwd-brutto-zakupu-" & StawkaVat) = 0 Then tmpKwoty.BruttoZakup += DocKwota
+                                    If StrComp(CechaName, "kwd-netto-transakcji-" & StawkaVat) = 0 Then tmpKwoty.NettoTrans += DocKwota
+                                    If StrComp(CechaName, "kwd-vat-transakcji-" & StawkaVat) = 0 Then tmpKwoty.VATTrans += DocKwota
+                                    If StrComp(CechaName, "kwd-brutto-transakcji-" & StawkaVat) = 0 Then tmpKwoty.BruttoTrans += DocKwota
 
                                     ' Added only when newly created, so each rate appears once in
                                     ' KwotyVAT.
@@ -289,31 +289,31 @@ Partial Public Class Form1
                                 ' Document totals come from names without a rate suffix and are
                                 ' kept apart from the per-rate sums. They are read even when
                                 ' stawka-vat is empty.
-                                If StrComp(CechaName, "kwd-netto-zakupu") = 0 Then DocGT.sumNettoZak += DocWartNetto
-                                If StrComp(CechaName, "kwd-vat-zakupu") = 0 Then DocGT.sumVATZak += DocWartNetto
-                                If StrComp(CechaName, "kwd-brutto-zakupu") = 0 Then DocGT.sumBruttoZak += DocWartNetto
+                                If StrComp(CechaName, "kwd-netto-zakupu") = 0 Then DocGT.sumNettoZak += DocKwota
+                                If StrComp(CechaName, "kwd-vat-zakupu") = 0 Then DocGT.sumVATZak += DocKwota
+                                If StrComp(CechaName, "kwd-brutto-zakupu") = 0 Then DocGT.sumBruttoZak += DocKwota
 
-                                If StrComp(CechaName, "kwd-netto-transakcji") = 0 Then DocGT.sumNettoTrans += DocWartNetto
-                                If StrComp(CechaName, "kwd-vat-transakcji") = 0 Then DocGT.sumVATTrans += DocWartNetto
-                                If StrComp(CechaName, "kwd-brutto-transakcji") = 0 Then DocGT.sumBruttoTrans += DocWartNetto
+                                If StrComp(CechaName, "kwd-netto-transakcji") = 0 Then DocGT.sumNettoTrans += DocKwota
+                                If StrComp(CechaName, "kwd-vat-transakcji") = 0 Then DocGT.sumVATTrans += DocKwota
+                                If StrComp(CechaName, "kwd-brutto-transakcji") = 0 Then DocGT.sumBruttoTrans += DocKwota
 
-                                If StrComp(CechaName, "kwd-zaplata") = 0 Then DocGT.Zaplacono += DocWartNetto  ' zapłata dla KB
+                                If StrComp(CechaName, "kwd-zaplata") = 0 Then DocGT.Zaplacono += DocKwota  ' zapłata dla KB
 
 
                                 ' The card amount is assigned, not summed, so the last kwd-karta
                                 ' node wins. The card name is taken only for a nonzero amount that
                                 ' has a description.
                                 If StrComp(CechaName, "kwd-karta") = 0 Then
-                                    DocGT.ZaplaconoKarta = DocWartNetto   ' zapłata karta
-                                    If DocWartNetto <> 0 AndAlso Not String.IsNullOrEmpty(DocOpis) Then DocGT.ZaplaconoKartaNazwaKarty = DocOpis  ' nazwa karty z opisu
+                                    DocGT.ZaplaconoKarta = DocKwota   ' zapłata karta
+                                    If DocKwota <> 0 AndAlso Not String.IsNullOrEmpty(DocOpis) Then DocGT.ZaplaconoKartaNazwaKarty = DocOpis  ' nazwa karty z opisu
                                 End If
 
-                                If StrComp(CechaName, "kwd-gotowka") = 0 Then DocGT.ZaplaconoGotowka += DocWartNetto   ' Zapłata gotówka
+                                If StrComp(CechaName, "kwd-gotowka") = 0 Then DocGT.ZaplaconoGotowka += DocKwota   ' Zapłata gotówka
                                 ' The outflow is added as an absolute value, so KwotaDokKas holds
                                 ' a positive sum for both KW and KP.
-                                If StrComp(CechaName, "kw-rozchod") = 0 Then DocGT.KwotaDokKas += Math.Abs(DocWartNetto)  ' pobranie tej kwoty gotówki dla VAT a drukowanie KW,
+                                If StrComp(CechaName, "kw-rozchod") = 0 Then DocGT.KwotaDokKas += Math.Abs(DocKwota)  ' pobranie tej kwoty gotówki dla VAT a drukowanie KW,
                                 ' jeżeli jest to KP to kwota ma dodatnia
-                                If StrComp(CechaName, "kw-przychod") = 0 Then DocGT.KwotaDokKas += DocWartNetto   ' pobranie tej kwoty gotówki dla VAT a drukowanie KW
+                                If StrComp(CechaName, "kw-przychod") = 0 Then DocGT.KwotaDokKas += DocKwota   ' pobranie tej kwoty gotówki dla VAT a drukowanie KW
                             End If
                         Next
                     End If
