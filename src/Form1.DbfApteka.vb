@@ -52,20 +52,20 @@ Partial Public Class Form1
         tmpKh = ustal_kh(rw, khTable, False, 1)
         ' TYPD must have at least three characters. A shorter value throws here, before the Try,
         ' so the exception goes to the caller and no message is shown.
-        Dim tmpFzrzb = tmptd.Substring(1, 2)
+        Dim tmpPodtyp = tmptd.Substring(1, 2)
 
         ' Characters two and three of the type code choose the description. ZAKUP is the default.
         tmpOpis = "ZAKUP" & KatDodatek
-        If tmpFzrzb = "KV" Then tmpOpis = "KOSZT" & KatDodatek
-        If tmpFzrzb = "TV" Then tmpOpis = "TRWAŁY" & KatDodatek
-        If tmpFzrzb = "ZN" Then tmpOpis = "ZAKUPNP" & KatDodatek
-        If tmpFzrzb = "WV" Then tmpOpis = "WEWNĘTRZNA" & KatDodatek
+        If tmpPodtyp = "KV" Then tmpOpis = "KOSZT" & KatDodatek
+        If tmpPodtyp = "TV" Then tmpOpis = "TRWAŁY" & KatDodatek
+        If tmpPodtyp = "ZN" Then tmpOpis = "ZAKUPNP" & KatDodatek
+        If tmpPodtyp = "WV" Then tmpOpis = "WEWNĘTRZNA" & KatDodatek
 
         Try
             sw.WriteLine("[NAGLOWEK]")
             ' A type starting with F is an invoice. Any other type gets the correction codes.
             If Strings.Left(tmptd, 1) = "F" Then
-                If ObsWewn And tmpFzrzb = "WV" Then
+                If ObsWewn And tmpPodtyp = "WV" Then
                     If Wewn1 Then
                         sw.Write("""FWN")
                     Else
@@ -75,7 +75,7 @@ Partial Public Class Form1
                     sw.Write("""FZ")
                 End If
             Else
-                If ObsWewn And tmpFzrzb = "WV" Then
+                If ObsWewn And tmpPodtyp = "WV" Then
                     If Wewn1 Then
                         sw.Write("""KWN")
                     Else
@@ -129,7 +129,7 @@ Partial Public Class Form1
             sw.Write(tmpData2 & "," & tmpData2 & ",1,1,""Cena ostanitej dost."",")
             ' Internal WV documents get 0.0000 in the fourth amount when ObsWewn is set. Otherwise
             ' that field repeats P12.
-            sw.Write(NFormat(rw("P12"), "0.0000") & "," & NFormat(rw("P13"), "0.0000") & "," & NFormat(rw("P11"), "0.0000") & "," & IIf(ObsWewn And tmpFzrzb = "WV", "0.0000", NFormat(rw("P12"), "0.0000")) & ",,0.0000,,")
+            sw.Write(NFormat(rw("P12"), "0.0000") & "," & NFormat(rw("P13"), "0.0000") & "," & NFormat(rw("P11"), "0.0000") & "," & IIf(ObsWewn And tmpPodtyp = "WV", "0.0000", NFormat(rw("P12"), "0.0000")) & ",,0.0000,,")
             ' Invoices take this date from DTA4 and corrections from DTA2.
             If Strings.Left(tmptd, 1) = "F" Then
                 sw.Write(DateConv(rw("DTA4")))
@@ -285,7 +285,7 @@ Partial Public Class Form1
         tmpA = txtConvert(ConversionProfile, "WIN", rw("ADRK").ToString.Trim)
         tmpND = txtConvert(ConversionProfile, "WIN", rw("NDKR").ToString.Trim)
         tmpKh = ustal_kh(rw, khTable, False, 2)
-        Dim tmpFzrzb = tmptd.Substring(1, 2)
+        Dim tmpPodtyp = tmptd.Substring(1, 2)
 
         tmpOpis = "SPRZEDAŻ" & KatDodatek
 
@@ -386,7 +386,7 @@ Partial Public Class Form1
         tmpNR = txtConvert(ConversionProfile, "WIN", rw("NDOK").ToString.Trim)
         tmpData = DateConv(rw("DTA2"))
         tmpKh = ustal_kh(rw, khTable, False, 0)
-        Dim tmpFzrzb = tmptd.Substring(1, 2)
+        Dim tmpPodtyp = tmptd.Substring(1, 2)
         tmpOpis = "MAGAZYN" & KatDodatek
         Try
             sw.WriteLine("[NAGLOWEK]")
@@ -434,7 +434,7 @@ Partial Public Class Form1
         tmpData = DateConv(rw("DTA2"))
         tmpND = txtConvert(ConversionProfile, "WIN", rw("NDKR").ToString.Trim)
 
-        Dim tmpFzrzb = tmptd.Substring(1, 2)
+        Dim tmpPodtyp = tmptd.Substring(1, 2)
 
         tmpOpis = "DETAL" & KatDodatek
         ' KRF documents are described as sales rather than retail.

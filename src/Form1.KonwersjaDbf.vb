@@ -11,7 +11,7 @@ Partial Public Class Form1
     ''' A negative kind takes the kind of the current document, 2 for a sale and 1 for a purchase. A
     ''' contractor already seen on the other side becomes 0, e.g. kind 1 with a sale gives 0.
     ''' </summary>
-    Private Function DetermineDocumentKind(RodzajObecny As Integer, CzySprzedaz As Boolean) As Integer
+    Private Function DetermineCounterpartyKind(RodzajObecny As Integer, CzySprzedaz As Boolean) As Integer
         Dim ret As Integer
         Dim TymcRodzaj As Integer
         TymcRodzaj = RodzajObecny
@@ -31,8 +31,6 @@ Partial Public Class Form1
         ret = TymcRodzaj
         Return ret
     End Function
-
-    'Conversia specifica pentru GT HURT
 
 #Region "FIRMY"
     ''' <summary>

@@ -343,9 +343,9 @@ Partial Public Class Form1
     ''' </summary>
     Friend Function Init_Config_XML() As Int16
 
-        Dim salma As DirectorySecurity
+        Dim zabezpieczenia As DirectorySecurity
         Dim accessRule As FileSystemAccessRule
-        Dim ci_cu As SecurityIdentifier
+        Dim wszyscy As SecurityIdentifier
 
         Init_Config_XML = 0
 
@@ -365,21 +365,21 @@ Partial Public Class Form1
             Try
                 Dim dk As IO.DirectoryInfo
                 dk = System.IO.Directory.CreateDirectory(XML_konfig_dir)
-                salma = dk.GetAccessControl
+                zabezpieczenia = dk.GetAccessControl
 
                 ' The rule grants full control to the Everyone SID and is inherited by subfolders
                 ' and files, so any account on the machine can rewrite the shared file. It is
                 ' applied only when this call creates the directory; an existing directory keeps
                 ' its ACL.
-                ci_cu = New SecurityIdentifier(WellKnownSidType.WorldSid, Nothing)   ' w sumie to wszyscy
-                accessRule = New FileSystemAccessRule(ci_cu, _
+                wszyscy = New SecurityIdentifier(WellKnownSidType.WorldSid, Nothing)   ' w sumie to wszyscy
+                accessRule = New FileSystemAccessRule(wszyscy, _
                                         FileSystemRights.FullControl, _
                                         InheritanceFlags.ContainerInherit Or _
                                           InheritanceFlags.ObjectInherit, _
                                         PropagationFlags.None, _
                                         AccessControlType.Allow)
-                salma.AddAccessRule(accessRule)
-                dk.SetAccessControl(salma)
+                zabezpieczenia.AddAccessRule(accessRule)
+                dk.SetAccessControl(zabezpieczenia)
             Catch ex As Exception
                 Call Wspolne_RALSAZA.blad("Blad tworzenia katalogu plikow konfiguracyjnych: " & XML_konfig_dir, ex, Nothing, Nothing)
                 Return -1

@@ -514,8 +514,8 @@ Partial Public Class Form1
                     ' Kontrahent and Odbiorca are the Counterparty objects held in LFirm, so this
                     ' changes the shared object. The kind set here is passed back in for every
                     ' later document naming the same firm.
-                    If Not DocGT.Kontrahent Is Nothing Then DocGT.Kontrahent.KhRodzaj = DetermineDocumentKind(DocGT.Kontrahent.KhRodzaj, czySprzedaz)
-                    If Not DocGT.Odbiorca Is Nothing Then DocGT.Odbiorca.KhRodzaj = DetermineDocumentKind(DocGT.Odbiorca.KhRodzaj, czySprzedaz)
+                    If Not DocGT.Kontrahent Is Nothing Then DocGT.Kontrahent.KhRodzaj = DetermineCounterpartyKind(DocGT.Kontrahent.KhRodzaj, czySprzedaz)
+                    If Not DocGT.Odbiorca Is Nothing Then DocGT.Odbiorca.KhRodzaj = DetermineCounterpartyKind(DocGT.Odbiorca.KhRodzaj, czySprzedaz)
 
                     If DocGT.GTTyp > 0 Then
                         ' dodanie tylko nowych dokumentów, istniejące tego typu dokumenty nie są jeszcze rejestrowane w GT

@@ -4,7 +4,7 @@ Public Class Kategorie
     ''' <summary>
     ''' Only closes the form; the grid is read-only, so nothing needs saving.
     ''' </summary>
-    Private Sub bt_zamknij_Click(sender As Object, e As EventArgs) Handles CloseButton.Click
+    Private Sub CloseButton_Click(sender As Object, e As EventArgs) Handles CloseButton.Click
         Me.Close()
     End Sub
 

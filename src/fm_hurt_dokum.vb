@@ -51,7 +51,7 @@ Public Class fm_hurt_dokum
     ''' Wired to Leave rather than TextChanged, so the number is checked once the user leaves the
     ''' box, not on every keystroke.
     ''' </summary>
-    Private Sub tx_numerFK_TextChanged(sender As Object, e As EventArgs) Handles tx_numerFK.Leave
+    Private Sub tx_numerFK_Leave(sender As Object, e As EventArgs) Handles tx_numerFK.Leave
         tx_numerFK_Change()
     End Sub
 
