@@ -143,7 +143,7 @@ Partial Public Class Form1
 
             ' Content errors come back as text rather than as an exception, so they are reported
             ' here. Header lines already written stay in the stream.
-            Wynik = (zapisz_zawartosc(sw, rw))
+            Wynik = zapisz_zawartosc(sw, rw)
             If Wynik.Trim.Length > 0 Then
                 MsgBox("Wystąpił błąd przy zapisie dokumentów zakupu numer: " & tmpNR & " Opis błędu: " & Wynik, MsgBoxStyle.Critical, "Mitaria GT")
                 tmpR = False
@@ -326,7 +326,7 @@ Partial Public Class Form1
                 sw.Write(",")
                 ' FISO is read only when it holds a String. Z or S marks a retail invoice, dated
                 ' DTA2.
-                If rw("FISO").GetType().ToString = "System.String" Then
+                If rw("FISO").GetType() Is GetType(String) Then
                     If rw("FISO") = "Z" Or rw("FISO") = "S" Then
                         sw.Write(tmpData1 & ",""Faktura detaliczna""")
                     Else

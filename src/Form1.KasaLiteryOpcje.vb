@@ -100,7 +100,7 @@ Partial Public Class Form1
 
         End Try
 
-        Return (ret)
+        Return ret
     End Function
     ''' <summary>
     ''' Only a DateTime after 1 Jan 1910 gives a value, as yyyyMMdd followed by six zeros. DBNull,
@@ -108,7 +108,7 @@ Partial Public Class Form1
     ''' </summary>
     Private Function DateConv(dt As Object) As String
         Dim ret = ""
-        If (dt.GetType.ToString = "System.DateTime") Then
+        If dt.GetType Is GetType(DateTime) Then
             Dim s As DateTime = dt
             If (s > New Date(1910, 1, 1)) Then ret = s.ToString("yyyyMMdd") + "000000"
         End If

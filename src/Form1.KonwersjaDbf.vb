@@ -12,7 +12,6 @@ Partial Public Class Form1
     ''' contractor already seen on the other side becomes 0, e.g. kind 1 with a sale gives 0.
     ''' </summary>
     Private Function DetermineCounterpartyKind(RodzajObecny As Integer, CzySprzedaz As Boolean) As Integer
-        Dim ret As Integer
         Dim TymcRodzaj As Integer
         TymcRodzaj = RodzajObecny
         If RodzajObecny < 0 Then
@@ -28,8 +27,7 @@ Partial Public Class Form1
                 TymcRodzaj = 0
             End If
         End If
-        ret = TymcRodzaj
-        Return ret
+        Return TymcRodzaj
     End Function
 
 #Region "FIRMY"
@@ -143,8 +141,8 @@ Partial Public Class Form1
 
                 ' With a single node the divisor is 0 and the ratio is infinite, so the value is
                 ' capped at 10.
-                ProgressBar.Value = CType(If(CntFirm / CountFirm * 10 > 10, 10, Int(CntFirm / CountFirm * 10)), Integer)
-                fmLogRes.LogProcent(CType(If(CntFirm / CountFirm * 10 > 10, 10, Int(CntFirm / CountFirm * 10)), Integer))
+                ProgressBar.Value = If(CntFirm / CountFirm * 10 > 10, 10, Int(CntFirm / CountFirm * 10))
+                fmLogRes.LogProcent(If(CntFirm / CountFirm * 10 > 10, 10, Int(CntFirm / CountFirm * 10)))
 
                 ' Repainting every 50 nodes keeps the window responsive without slowing down large
                 ' files.
@@ -191,7 +189,7 @@ Partial Public Class Form1
         ' tymckhs: symbol kontrahenta na wyjsciu _
         'schowek tymc
 
-        modsym = CType(IIf(ch_kategoriaMag.Checked, "_" & MagTextBox.Text.Trim.ToUpper, ""), String)
+        modsym = If(ch_kategoriaMag.Checked, "_" & MagTextBox.Text.Trim.ToUpper, "")
 
 
         ' The Jet dBASE provider takes the folder as the data source and the file name as the
@@ -307,11 +305,11 @@ Partial Public Class Form1
                 End If
         End Select
 
-        '//analiza VAT pentru 0-apteka 1-apteka-vat-23
+        'analiza VAT dla 0-apteka 1-apteka-vat-23
 
         Try
             ' The file is written in code page 1250, the same code page the INFO header declares.
-            SW2 = New System.IO.StreamWriter(tx_file_insert.Text.Trim, False, System.Text.Encoding.GetEncoding(CType(1250, Integer)))
+            SW2 = New System.IO.StreamWriter(tx_file_insert.Text.Trim, False, System.Text.Encoding.GetEncoding(1250))
             SW2.WriteLine("[INFO]")
             ' Quotes inside the license name are doubled so the quoted field stays intact.
             SW2.Write("""1.05""" & "," & "0" & "," & "1250" & ",""Konwerter MITARIA->GT wersja: " & Reg_Proj_Wersja & " Licencja dla: " & LicenseName.Replace("""", """""") & """,""" & "PLIK" & """,")
@@ -323,15 +321,15 @@ Partial Public Class Form1
             ' Clone copies only the columns, so wHKh starts empty and is filled with contractors
             ' by the document writers.
             wHKh = wH.Clone
-            Dim AlLgTabela As Integer = 1
-            If CType(RodzajMitaria, Byte) = 0 Or CType(RodzajMitaria, Byte) = 1 Then
+            Dim NrWiersza As Integer = 1
+            If RodzajMitaria = 0 Or RodzajMitaria = 1 Then
                 detectvat(wH)
             End If
 
             For Each wWCh In wH.Rows
-                ProgressBar.Value = CType(Int(AlLgTabela / wH.Rows.Count * 100), Integer)
-                AlLgTabela += 1
-                If CType(RodzajMitaria, Byte) = 0 Or CType(RodzajMitaria, Byte) = 1 Then
+                ProgressBar.Value = Int(NrWiersza / wH.Rows.Count * 100)
+                NrWiersza += 1
+                If RodzajMitaria = 0 Or RodzajMitaria = 1 Then
                     tymcs = Strings.Left(wWCh("TYPD").ToString.Trim, 3) ' sprawdzam czy rodzaj dokumentów
                 Else
                     ' Wholesale codes are compared whole, as the configured prefix followed by
@@ -341,7 +339,7 @@ Partial Public Class Form1
 
 
                 ' In demo mode only pharmacy rows dated on or before DemoDT are converted.
-                If (((CDate(wWCh("DTA2")) <= DemoDT) And Demo) Or Not (Demo)) AndAlso (CType(RodzajMitaria, Byte) = 0 Or CType(RodzajMitaria, Byte) = 1) Then
+                If (((CDate(wWCh("DTA2")) <= DemoDT) And Demo) Or Not (Demo)) AndAlso (RodzajMitaria = 0 Or RodzajMitaria = 1) Then
                     If tymcs = "FZV" Or tymcs = "KZV" Or tymcs = "FKV" Or tymcs = "FTV" Or tymcs = "KKV" Or tymcs = "KTV" Or tymcs = "FZN" Or tymcs = "KZN" Then 'zakupy
                         fakt_zakupu(SW2, wWCh, wHKh, modsym, False, False)
                     End If
@@ -374,7 +372,7 @@ Partial Public Class Form1
                     End If
                 End If
 
-                If CType(RodzajMitaria, Byte) = 2 Then
+                If RodzajMitaria = 2 Then
                     If tymcs = TypHurt_PZ & TypHurt_NrFK.ToString Or tymcs = TypHurt_PZK & TypHurt_NrFK.ToString Or tymcs = TypHurt_FZ & TypHurt_NrFK.ToString Or tymcs = TypHurt_KFZ & TypHurt_NrFK.ToString Then 'zakupy
                         fakt_zakupu_hurt(SW2, wWCh, wHKh, modsym, False, False)
                     End If
@@ -576,7 +574,6 @@ Partial Public Class Form1
         ' Settles the contractor symbol for one document row and writes it back into NKNT, so the
         ' document and the contractor list carry the same symbol. A new contractor is copied into
         ' khTable with its type in P01.
-        Dim rez As String
         Dim rwwork As DataRow
 
         ' Zmienne typowe dla każdej conversji z własnym indexem
@@ -672,8 +669,7 @@ Partial Public Class Form1
             khTable.Rows(khTable.Rows.Count - 1)("P01") = KhTyp
         End If
 
-        rez = SymbolKh
-        Return rez
+        Return SymbolKh
 
     End Function
 

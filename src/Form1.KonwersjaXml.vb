@@ -11,7 +11,7 @@ Partial Public Class Form1
 
         ' Only a non-blank String is quoted. Nothing, a non-string or a whitespace-only string
         ' gives an empty result.
-        If Not st Is Nothing AndAlso st.GetType() Is Type.GetType("System.String") AndAlso st.Trim.Length > 0 Then
+        If Not st Is Nothing AndAlso st.GetType() Is GetType(String) AndAlso st.Trim.Length > 0 Then
             ' Embedded quotes are doubled, so ab"c becomes "ab""c". Each CRLF becomes CR followed
             ' by Environment.NewLine.
             s = Chr(34) + st.Replace(Chr(34), Chr(34) & Chr(34)).Replace(vbCrLf, vbCr & Environment.NewLine) + Chr(34)

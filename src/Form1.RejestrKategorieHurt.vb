@@ -56,7 +56,6 @@ Partial Public Class Form1
             If (HKLM) Then rk = Registry.LocalMachine.OpenSubKey(key, False) Else rk = Registry.CurrentUser.OpenSubKey(key, False)
             ' Returns True only when the subkey can be opened for reading.
             If rk IsNot Nothing Then
-                Dim zm As String = rk.GetValue(key, "brak")
                 rk.Close()
                 CheckRegKey = True
             End If
@@ -101,17 +100,17 @@ Partial Public Class Form1
         Dim sufix As String
         ' Appended to every category when per-warehouse categories are on. For example, MagTextBox
         ' " mag1 " gives "_MAG1", and the category becomes "SPRZEDAŻ_MAG1".
-        sufix = CType(IIf(ch_kategoriaMag.Checked, "_" & MagTextBox.Text.Trim.ToUpper, ""), String)
+        sufix = If(ch_kategoriaMag.Checked, "_" & MagTextBox.Text.Trim.ToUpper, "")
         f_kat.Clear()
         f_kat.Rows.Clear()
         f_kat.Columns.Clear()
         ' The column order here fixes the grid's column order, which differs from the argument
         ' order of dodaj_opis_kat.
-        f_kat.Columns.Add("RD", Type.GetType("System.String"))
-        f_kat.Columns.Add("XML", Type.GetType("System.String"))
-        f_kat.Columns.Add("KS", Type.GetType("System.String"))
-        f_kat.Columns.Add("GT", Type.GetType("System.String"))
-        f_kat.Columns.Add("KT", Type.GetType("System.String"))
+        f_kat.Columns.Add("RD", GetType(String))
+        f_kat.Columns.Add("XML", GetType(String))
+        f_kat.Columns.Add("KS", GetType(String))
+        f_kat.Columns.Add("GT", GetType(String))
+        f_kat.Columns.Add("KT", GetType(String))
         'mitaria ap
         dodaj_opis_kat(f_kat, "Dokumenty z programu KS-AOW (Mitaria Apteka Windows)", "", "", "", "")
         dodaj_opis_kat(f_kat, "Faktura Sprzedaży", "FS - Faktura Sprzedaży", "FSV", "FS", "SPRZEDAŻ" + sufix)
@@ -353,8 +352,7 @@ Partial Public Class Form1
         ' created under it.
         If System.IO.Directory.Exists(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\RALSAZA") = False Then
             Try
-                Dim dk As IO.DirectoryInfo
-                dk = System.IO.Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\RALSAZA")
+                System.IO.Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\RALSAZA")
             Catch ex As Exception
                 Call Wspolne_RALSAZA.blad("Blad tworzenia katalogu plikow konfiguracyjnych: " & Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\RALSAZA", ex, Nothing, Nothing)
                 Return -1

@@ -28,7 +28,7 @@ Partial Public Class Form1
 
         ' Example: checked with " mag1 " gives "_MAG1", making the purchase category "ZAKUP_MAG1".
         ' Unchecked adds nothing.
-        Dim doKategorii As String = CStr(IIf(ch_kategoriaMag.Checked, "_" & MagTextBox.Text.Trim.ToUpper, ""))
+        Dim doKategorii As String = If(ch_kategoriaMag.Checked, "_" & MagTextBox.Text.Trim.ToUpper, "")
 
         Dim DocumentDate As Date
         Dim DocKwota, DokStawkaVat As Decimal
@@ -255,7 +255,7 @@ Partial Public Class Form1
                                             StawkaVat = "np"
                                             VatRateSymbol = "npo"
                                         Else
-                                            blad("Dla dokumentu " & DocGT.NrDok & " z dnia: " & CStr(Str2Date(DocGT.DataWyst, Str2DateEnum.BrakWyboru)) & " TypDok: " & DocGT.TypDok & NewLine(1) &
+                                            blad("Dla dokumentu " & DocGT.NrDok & " z dnia: " & CStr(DocGT.DataWyst) & " TypDok: " & DocGT.TypDok & NewLine(1) &
                                             "Pojawiła się nieznana stawka VAT: " & StawkaVat & NewLine(1) & "Powiadom autora o tej stawce VAT", Nothing, Nothing, Nothing)
                                             ' Processing continues after the report. The amounts
                                             ' are still kept, under the raw symbol with rate 0.
@@ -537,8 +537,8 @@ Partial Public Class Form1
                 ' Maps progress into the range 10 to 50. With 101 documents (licznik 100), the
                 ' 50th gives 10 + 20 = 30. Once numer_dok exceeds licznik the ratio passes 1 and
                 ' the bar shows 50.
-                ProgressBar.Value = CInt(If((numer_dok / licznik) * 40 > 40, 50, 10 + Int((numer_dok / licznik) * 40)))
-                fmLogRes.LogProcent(CInt(If((numer_dok / licznik) * 40 > 40, 50, 10 + Int((numer_dok / licznik) * 40))))
+                ProgressBar.Value = If((numer_dok / licznik) * 40 > 40, 50, 10 + Int((numer_dok / licznik) * 40))
+                fmLogRes.LogProcent(If((numer_dok / licznik) * 40 > 40, 50, 10 + Int((numer_dok / licznik) * 40)))
 
                 ' Windows messages are processed only every 50th document, which keeps the form
                 ' responsive at low cost.
@@ -554,9 +554,9 @@ Partial Public Class Form1
 
                 ' An error ends only this document: it is logged and reported, and the loop goes
                 ' on. WynikPrzetwarzania stays True.
-                fmLogRes.f(" !!!! Bład: " & wyj.Message.ToString & NewLine(1))
+                fmLogRes.f(" !!!! Bład: " & wyj.Message & NewLine(1))
 
-                blad("Błąd przetwarzania dokumentu: " & DocGT.NrDok & " z dnia: " & CStr(Str2Date(DocGT.DataWyst, Str2DateEnum.BrakWyboru)) & " TypDok: " & DocGT.TypDok & NewLine(1), wyj, Nothing, Nothing)
+                blad("Błąd przetwarzania dokumentu: " & DocGT.NrDok & " z dnia: " & CStr(DocGT.DataWyst) & " TypDok: " & DocGT.TypDok & NewLine(1), wyj, Nothing, Nothing)
 
             End Try
 

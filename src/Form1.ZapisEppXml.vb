@@ -426,7 +426,7 @@ nast1:
         tJPKKodyCRS_kraj1_opis_kraju = Strings.Left("Polska", 50)
         tJPKArkusz_kod_systemowy = Lewo("", 2)
         tJPKArkusz_wersja_schemy = Lewo("", 20)
-        tJPKArkusz_spod_urzedu_skarbowego = CByte("0")
+        tJPKArkusz_spod_urzedu_skarbowego = 0
 
         Try
             SW.WriteLine("[INFO]")
@@ -548,7 +548,7 @@ nast1:
     ''' </summary>
     Public Shared Function Lewo(ByVal st As Object, ByVal liczba As Integer) As String
         Dim wynik As String = ""
-        If st.GetType Is Type.GetType("System.String") Then
+        If st.GetType Is GetType(String) Then
             wynik = Strings.Left(CStr(st), liczba)
         End If
         Return wynik

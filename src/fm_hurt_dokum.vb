@@ -86,11 +86,11 @@ Public Class fm_hurt_dokum
         tblHurt.Clear()
         tblHurt.Rows.Clear()
         tblHurt.Columns.Clear()
-        tblHurt.Columns.Add("RD", Type.GetType("System.String"))
-        tblHurt.Columns.Add("KS", Type.GetType("System.String"))
-        tblHurt.Columns.Add("KT", Type.GetType("System.String"))
-        tblHurt.Columns.Add("GT", Type.GetType("System.String"))
-        tblHurt.Columns.Add("GTK", Type.GetType("System.String"))
+        tblHurt.Columns.Add("RD", GetType(String))
+        tblHurt.Columns.Add("KS", GetType(String))
+        tblHurt.Columns.Add("KT", GetType(String))
+        tblHurt.Columns.Add("GT", GetType(String))
+        tblHurt.Columns.Add("GTK", GetType(String))
         dg1.DataSource = tblHurt
         dg1.Columns("RD").HeaderText = "Typ dokukentu"
         dg1.Columns("RD").Width = 260
