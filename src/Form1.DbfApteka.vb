@@ -87,17 +87,17 @@ Partial Public Class Form1
             End If
             ' An empty number is replaced so the number fields are never blank.
             If tmpNR.Length = 0 Then tmpNR = "Brak numeru"
-            Dim tmp1, tmp2 As String
+            Dim tmpA2, tmpNSkr As String
             ' A name longer than 39 characters is cut to 40 for the short-name field, or 41 if a
             ' quote gets doubled. The full name still goes into the next field.
             If tmpN.Length > 39 Then
-                tmp2 = StringsLeftEPP(tmpN, 40)
+                tmpNSkr = StringsLeftEPP(tmpN, 40)
             Else
-                tmp2 = tmpN
+                tmpNSkr = tmpN
             End If
             ' A long address is split at the last space between index 39 and 48, or at 45 if there
             ' is none. Example: 60 characters with spaces at 41 and 44 give 44 characters in tmpA
-            ' and the trimmed rest in tmp1. tmp1 is written before tmpA.
+            ' and the trimmed rest in tmpA2. tmpA2 is written before tmpA.
             If tmpA.Length > 49 Then
                 Dim tind1 As Byte
                 Dim tind2 As Byte = 0
@@ -105,10 +105,10 @@ Partial Public Class Form1
                     If Asc(tmpA.Substring(tind1, 1)) = 32 Then tind2 = tind1
                 Next
                 If tind2 = 0 Then tind2 = 45
-                tmp1 = Trim(tmpA.Substring(tind2))
+                tmpA2 = Trim(tmpA.Substring(tind2))
                 tmpA = Trim(tmpA.Substring(0, tind2))
             Else
-                tmp1 = ""
+                tmpA2 = ""
             End If
 
             ' The number is written into two fields with apostrophes removed.
@@ -124,8 +124,8 @@ Partial Public Class Form1
                 sw.Write("""" & tmpND.Trim.Replace("'", "") & """," & DateConv(rw("DTA4")) & ",,,")
             End If
 
-            sw.Write("""" & tmpKh & """,""" & tmp2.Trim.Replace("'", "") & """,""" & tmpN.Trim.Replace("'", "") & """,")
-            sw.Write("""" & tmp1.Trim.Replace("'", "") & """,,""" & tmpA.Trim.Replace("'", "") & """,""" & tmpNIP & """,""" & tmpOpis & """,""" & tmpOpis & """,," & tmpData1 & ",")
+            sw.Write("""" & tmpKh & """,""" & tmpNSkr.Trim.Replace("'", "") & """,""" & tmpN.Trim.Replace("'", "") & """,")
+            sw.Write("""" & tmpA2.Trim.Replace("'", "") & """,,""" & tmpA.Trim.Replace("'", "") & """,""" & tmpNIP & """,""" & tmpOpis & """,""" & tmpOpis & """,," & tmpData1 & ",")
             sw.Write(tmpData2 & "," & tmpData2 & ",1,1,""Cena ostanitej dost."",")
             ' Internal WV documents get 0.0000 in the fourth amount when ObsWewn is set. Otherwise
             ' that field repeats P12.
@@ -162,7 +162,7 @@ Partial Public Class Form1
     ''' </summary>
     Private Function zapisz_zawartosc(ByVal sw As StreamWriter, rw As DataRow) As String
         Dim OpisBledu As String = ""
-        Dim tmp1 As String
+        Dim tmpStawka As String
         Try
             'zapis zawartości -------------------------------------------------------------------------------------------------------------------
             sw.WriteLine("[ZAWARTOSC]")
@@ -232,20 +232,20 @@ Partial Public Class Form1
                 ' Nets P01–P04 pair with VAT P06–P09, and both must be nonzero. The "##" format
                 ' leaves only a whole rounded percent.
                 If rw("P01") <> 0 And rw("P06") <> 0 Then
-                    tmp1 = (podajvat(rw, 1)).ToString("##")
-                    sw.WriteLine("""" + tmp1 + """," & tmp1 & ".0000," & NFormat(rw("P01"), "0.0000") & "," & NFormat(rw("P06"), "0.0000") & "," & NFormat(rw("P01") + rw("P06"), "0.0000"))
+                    tmpStawka = (podajvat(rw, 1)).ToString("##")
+                    sw.WriteLine("""" + tmpStawka + """," & tmpStawka & ".0000," & NFormat(rw("P01"), "0.0000") & "," & NFormat(rw("P06"), "0.0000") & "," & NFormat(rw("P01") + rw("P06"), "0.0000"))
                 End If
                 If rw("P02") <> 0 And rw("P07") <> 0 Then
-                    tmp1 = (podajvat(rw, 2)).ToString("##")
-                    sw.WriteLine("""" + tmp1 + """," & tmp1 & ".0000," & NFormat(rw("P02"), "0.0000") & "," & NFormat(rw("P07"), "0.0000") & "," & NFormat(rw("P02") + rw("P07"), "0.0000"))
+                    tmpStawka = (podajvat(rw, 2)).ToString("##")
+                    sw.WriteLine("""" + tmpStawka + """," & tmpStawka & ".0000," & NFormat(rw("P02"), "0.0000") & "," & NFormat(rw("P07"), "0.0000") & "," & NFormat(rw("P02") + rw("P07"), "0.0000"))
                 End If
                 If rw("P03") <> 0 And rw("P08") <> 0 Then
-                    tmp1 = (podajvat(rw, 3)).ToString("##")
-                    sw.WriteLine("""" + tmp1 + """," & tmp1 & ".0000," & NFormat(rw("P03"), "0.0000") & "," & NFormat(rw("P08"), "0.0000") & "," & NFormat(rw("P03") + rw("P08"), "0.0000"))
+                    tmpStawka = (podajvat(rw, 3)).ToString("##")
+                    sw.WriteLine("""" + tmpStawka + """," & tmpStawka & ".0000," & NFormat(rw("P03"), "0.0000") & "," & NFormat(rw("P08"), "0.0000") & "," & NFormat(rw("P03") + rw("P08"), "0.0000"))
                 End If
                 If rw("P04") <> 0 And rw("P09") <> 0 Then
-                    tmp1 = (podajvat(rw, 4)).ToString("##")
-                    sw.WriteLine("""" + tmp1 + """," & tmp1 & ".0000," & NFormat(rw("P04"), "0.0000") & "," & NFormat(rw("P09"), "0.0000") & "," & NFormat(rw("P04") + rw("P09"), "0.0000"))
+                    tmpStawka = (podajvat(rw, 4)).ToString("##")
+                    sw.WriteLine("""" + tmpStawka + """," & tmpStawka & ".0000," & NFormat(rw("P04"), "0.0000") & "," & NFormat(rw("P09"), "0.0000") & "," & NFormat(rw("P04") + rw("P09"), "0.0000"))
                 End If
                 ' P05 is written as a 0% line with zero VAT.
                 If rw("P05") <> 0 Then sw.WriteLine("""0"",0.0000," & NFormat(rw("P05"), "0.0000") & ",0.0000," & NFormat(rw("P05"), "0.0000"))
@@ -298,11 +298,11 @@ Partial Public Class Form1
                 sw.Write("""KFS")
             End If
             If tmpNR.Length = 0 Then tmpNR = "Brak numeru"
-            Dim tmp1, tmp2 As String
+            Dim tmpA2, tmpNSkr As String
             If tmpN.Length > 39 Then
-                tmp2 = StringsLeftEPP(tmpN, 40)
+                tmpNSkr = StringsLeftEPP(tmpN, 40)
             Else
-                tmp2 = tmpN
+                tmpNSkr = tmpN
             End If
             If tmpA.Length > 49 Then
                 Dim tind1 As Byte
@@ -311,10 +311,10 @@ Partial Public Class Form1
                     If Asc(tmpA.Substring(tind1, 1)) = 32 Then tind2 = tind1
                 Next
                 If tind2 = 0 Then tind2 = 45
-                tmp1 = Trim(tmpA.Substring(tind2))
+                tmpA2 = Trim(tmpA.Substring(tind2))
                 tmpA = Trim(tmpA.Substring(0, tind2))
             Else
-                tmp1 = ""
+                tmpA2 = ""
             End If
 
             ' Sales put the number in one field, and the field that purchases also fill stays
@@ -340,8 +340,8 @@ Partial Public Class Form1
                 sw.Write("""" & tmpND & """," & DateConv(rw("DTA4")) & ",")
             End If
 
-            sw.Write(",,""" & tmpKh & """,""" & tmp2 & """,""" & tmpN & """,")
-            sw.Write("""" & tmp1 & """,,""" & tmpA & """,""" & tmpNIP & """,""" & tmpOpis & """,""" & tmpOpis & """,,")
+            sw.Write(",,""" & tmpKh & """,""" & tmpNSkr & """,""" & tmpN & """,")
+            sw.Write("""" & tmpA2 & """,,""" & tmpA & """,""" & tmpNIP & """,""" & tmpOpis & """,""" & tmpOpis & """,,")
             sw.Write(tmpData1 & ",")
             ' Sales write DTA3 then DTA2 here, while purchases write DTA3 twice.
             sw.Write(tmpData2 & "," & tmpData1 & ",1,1,""Cena ostanitej dost."",")

@@ -481,7 +481,7 @@ Partial Public Class Form1
         ' rates when the documents are converted.
         Dim drm As DataRow
         Dim tmps As String
-        Dim modsym As Boolean = False
+        Dim bezVat As Boolean = False
 
         For Each drm In dt.Rows
             tmps = Strings.Left(drm("TYPD").ToString.Trim, 3)
@@ -489,13 +489,13 @@ Partial Public Class Form1
                 ' A third letter N marks a document without VAT, such as FZN or KZN, so its
                 ' amounts must not influence the rates.
                 If tmps.Substring(2, 1) = "N" Then
-                    modsym = True
+                    bezVat = True
                 Else
-                    modsym = False
+                    bezVat = False
                 End If
             End If
 
-            If Not modsym Then
+            If Not bezVat Then
                 podajvat(drm, 1)
                 podajvat(drm, 2)
                 podajvat(drm, 3)
@@ -515,24 +515,24 @@ Partial Public Class Form1
             Dim rcvt As Decimal
             ' Column Pn holds the net amount and P(n+5) holds its VAT, so pole 1 pairs P01 with
             ' P06 and pole 4 pairs P04 with P09.
-            Dim rvat As Decimal = CDec(rw("P0" & pole.ToString.Trim))
-            Dim nvat As Decimal = CDec(rw("P0" & (pole + 5).ToString.Trim))
+            Dim kwNetto As Decimal = CDec(rw("P0" & pole.ToString.Trim))
+            Dim kwVat As Decimal = CDec(rw("P0" & (pole + 5).ToString.Trim))
             Dim pr As Decimal
 
             'ustal procent pr
-            If rvat <> 0 Then
-                If Math.Abs(rvat) >= 1 Then
+            If kwNetto <> 0 Then
+                If Math.Abs(kwNetto) >= 1 Then
                     ' Rate as a whole percent of the VAT amount over the net amount, e.g. net
                     ' 100.00 and VAT 23.00 give 23; negative corrections give the same rate
                     ' through Math.Abs.
-                    pr = Math.Abs(Int(Math.Round((nvat / rvat) * 100, 0)))
+                    pr = Math.Abs(Int(Math.Round((kwVat / kwNetto) * 100, 0)))
                     If pvat(pole) = -1 Then
                         pvat(pole) = pr
                     Else
                         ' A stored rate is replaced only by rows with a net of at least 5, because
                         ' on small amounts the rounded VAT skews the ratio, e.g. net 1.20 and VAT
                         ' 0.28 give 23 but VAT 0.27 gives 23 too while 0.26 gives 22.
-                        If pvat(pole) <> pr And Math.Abs(rvat) >= 5 Then
+                        If pvat(pole) <> pr And Math.Abs(kwNetto) >= 5 Then
                             pvat(pole) = pr
                         End If
                     End If
@@ -543,8 +543,8 @@ Partial Public Class Form1
                     ' 20.
                     If pvat(pole) = -1 Then
                         For Each prs In stvat
-                            rcvt = Math.Round((rvat * prs) / 100, 2)
-                            If rcvt = nvat Then
+                            rcvt = Math.Round((kwNetto * prs) / 100, 2)
+                            If rcvt = kwVat Then
                                 pr = prs
                                 Exit For
                             End If
@@ -552,7 +552,7 @@ Partial Public Class Form1
                         ' If no dictionary rate matches, pr is still 0 and the ratio is used as a
                         ' last resort.
                         If pr = 0 Then
-                            pr = Math.Abs(Int(Math.Round((nvat / rvat) * 100, 0)))
+                            pr = Math.Abs(Int(Math.Round((kwVat / kwNetto) * 100, 0)))
                         End If
                     Else
                         pr = pvat(pole)
