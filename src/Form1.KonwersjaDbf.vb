@@ -258,7 +258,7 @@ Partial Public Class Form1
             End If
         End If
 
-        'analiza VAT pentru 0-apteka 1-apteka-vat-23
+        'analiza VAT dla 0-apteka 1-apteka-vat-23
 
         ProgressBar.Visible = True
         ProgressBar.Value = 0
